@@ -1,0 +1,2 @@
+Partial Class TexTraExcelAddin
+End Class
