@@ -301,7 +301,7 @@ Public Module ModuleControl
         End If
 
         ''原文のリストの場合、まず原文専用を先に上げる
-        For Each val In [Enum].GetValues(GetType(Language))
+        For Each val As Language In [Enum].GetValues(GetType(Language))
             If LANGUAGE_FOR_ORG.Contains(val) Then
                 list_for_org_key.Add(val)
                 list_for_org.Add(New ComboItem(val, get_言語名(val)))
@@ -311,7 +311,7 @@ Public Module ModuleControl
         ''一般用のリストを作る
         Dim list_for_not_org As New List(Of ComboItem)
         If for_org = False Then
-            For Each val In [Enum].GetValues(GetType(Language))
+            For Each val As Language In [Enum].GetValues(GetType(Language))
                 If Not list_for_org_key.Contains(val) AndAlso
                     Not val = Language.none Then
                     list_for_not_org.Add(New ComboItem(val, get_言語名(val)))

@@ -149,10 +149,10 @@ Module ModuleXML
             Dim xdoc As New XmlDocument
             ' load_my_setup looks for this same root name, so both must build it the same way.
             Dim root_elm As XmlElement = xdoc.CreateElement(ModuleConstants.APPLICATION_NAME_CD & "Settings") : xdoc.AppendChild(root_elm)
-            For Each s_property As System.Reflection.PropertyInfo In GetType(MySettings).GetProperties()
+            For Each s_property As System.Reflection.PropertyInfo In GetType(My.MySettings).GetProperties()
                 ' Only members declared on MySettings itself and named in _list_items_settings are
                 ' saved.
-                If s_property.DeclaringType Is GetType(MySettings) AndAlso _list_items_settings.Contains(s_property.Name) Then
+                If s_property.DeclaringType Is GetType(My.MySettings) AndAlso _list_items_settings.Contains(s_property.Name) Then
                     Dim prop_val As Object = s_property.GetValue(My.Settings, Nothing)
                     Dim elm As XmlElement = xdoc.CreateElement(s_property.Name) : root_elm.AppendChild(elm)
                     elm.SetAttribute("value", prop_val)
@@ -176,7 +176,7 @@ Module ModuleXML
             ' Every child element whose name matches a MySettings property is set, whether or not
             ' it is in _list_items_settings.
             Dim root_elm As XmlElement = xdoc.GetElementsByTagName(ModuleConstants.APPLICATION_NAME_CD & "Settings")(0)
-            Dim type_my_settings As Type = GetType(MySettings)
+            Dim type_my_settings As Type = GetType(My.MySettings)
             For Each elm As XmlElement In root_elm.ChildNodes
                 Dim x As PropertyInfo = type_my_settings.GetProperty(elm.Name)
                 If Not IsNothing(x) Then

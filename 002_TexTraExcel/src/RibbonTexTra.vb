@@ -53,7 +53,7 @@ Public Class RibbonTexTra
         ' Equal stored languages would make check_before_translate reject every run, so the pair
         ' is reset to auto and ja.
         If My.Settings.lang_org = My.Settings.lang_trans Then
-            My.Settings.lang_org = Language.auto
+            My.Settings.lang_org = Language.en
             My.Settings.lang_trans = Language.ja
         End If
         For Each ddi As Microsoft.Office.Tools.Ribbon.RibbonDropDownItem In Me.DropDownLang1.Items
@@ -204,7 +204,7 @@ Public Class RibbonTexTra
                         Dim res = ServerAccessor.get_auto_trans(text_org, language_org, language_trans)
                         ' Only the first response is checked. On failure the sub exits, and cells
                         ' already written keep their translations.
-                        If Not show_error_message_from_server(, My.Resources.mes_0103, res(0), , , f) Then
+                        If Not show_error_message_from_server(Nothing, My.Resources.mes_0103, res(0), , , f) Then
                             Exit Sub
                         End If
                         Dim strs As New List(Of String)
@@ -466,7 +466,7 @@ Public Class RibbonTexTra
         Cursor.Current = Cursors.WaitCursor
 
         Dim res = ServerAccessor.get_auto_trans(text_org, language_org, language_trans)
-        If Not show_error_message_from_server(, "翻訳に失敗しました。", res(0)) Then
+        If Not show_error_message_from_server(Nothing, "翻訳に失敗しました。", res(0)) Then
             Exit Sub
         End If
 
