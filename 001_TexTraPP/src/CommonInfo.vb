@@ -59,8 +59,8 @@ Module CommonInfo
         response_bean = New ServerAccessor.APIResponseBean
 
         ' Language.none means the pair saved in the settings is used.
-        lang_org = If(lang_org <> ModuleConstants.Language.none, lang_org, My.Settings.language_original)
-        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.language_translation)
+        lang_org = If(lang_org <> ModuleConstants.Language.none, lang_org, My.Settings.lang_org)
+        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.lang_trans)
 
 
         ' With refresh False, the cached list instance itself is returned, but only when it was
@@ -145,8 +145,8 @@ Module CommonInfo
 
         resp_bean = New ServerAccessor.APIResponseBean
 
-        lang_org = If(lang_org <> ModuleConstants.Language.none, lang_org, My.Settings.language_original)
-        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.language_translation)
+        lang_org = If(lang_org <> ModuleConstants.Language.none, lang_org, My.Settings.lang_org)
+        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.lang_trans)
 
 
         If Not refresh Then

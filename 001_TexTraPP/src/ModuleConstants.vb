@@ -228,7 +228,7 @@ Public Module ModuleConstants
         Return Not langs_not_like_en.Contains(lang)
     End Function
 
-    Public Function get_delimiter_by_language(lang As Language) As String
+    Public Function get_delimiter(lang As Language) As String
         If Not need_space_like_english(lang) Then
             ' No delimiter is used for languages listed in langs_not_like_en, and a single space
             ' is used for all others.
@@ -241,6 +241,9 @@ Public Module ModuleConstants
     Public API_SERVER_URL_MINHON As String = "mt-translation-api.example"
 
     Friend FILE_API_INIT_FILE As Object = "api.ini"
+
+    '移動先ではなくファイル毎の言語を対象にしている点に注意
+    Friend LANGUAGE_FOR_ORG() As Language = {Language.ja, Language.en, Language.cn, Language.tw}
 
     ''' <summary>
     ''' Keys are "source-target" built from get_lang_cd codes, e.g. "ja-zh-CN". Only these six pairs

@@ -32,8 +32,7 @@ Module ModulePP
     ''' PowerPointのTagに記載されたTEXTRA_TEXT_ORGを全て取得し、スライドの情報と併せて返す
     ''' </summary>
     ''' <returns></returns>
-    Public ReadOnly Property list_text_info As List(Of TextInfo)
-        Get
+    Public Function get_list_text_info() As List(Of TextInfo)
             Dim target_list = New List(Of TextInfo)
 
             For Each sld As PowerPoint.Slide In APP_PP.ActivePresentation.Slides
@@ -55,8 +54,7 @@ Module ModulePP
             Next
 
             Return target_list
-        End Get
-    End Property
+    End Function
 
     ''' <summary>
     ''' 対訳データの出力(実行ファイルと同じフォルダ下に作成される)
@@ -139,8 +137,8 @@ Module ModulePP
     ''' <returns>すべてのシェイプの置き換えが成功した場合True,そうでない場合False</returns>
     Public Function translate_slide(sld As PowerPoint.Slide) As Boolean
         ' The stored settings values are cast straight to Language.
-        Dim lang1 As Language = CType(My.MySettings.Default.language_original, Language)
-        Dim lang2 As Language = CType(My.MySettings.Default.language_translation, Language)
+        Dim lang1 As Language = CType(My.MySettings.Default.lang_org, Language)
+        Dim lang2 As Language = CType(My.MySettings.Default.lang_trans, Language)
 
         For Each shp As PowerPoint.Shape In sld.Shapes
             If Not translate_shape(shp, lang1, lang2) Then

@@ -15,6 +15,31 @@ Public Class RibbonTexTra
         backup_settings()
     End Sub
 
+    '設定ファイルのバックアップ（新しい10件を残す）
+    Private Sub backup_settings()
+        Try
+            Dim folder_path As String = IO.Path.GetDirectoryName(APP_DATA_FOLDER) & "\backup_settings\"
+            If Not IO.Directory.Exists(folder_path) Then
+                IO.Directory.CreateDirectory(folder_path)
+            End If
+
+            save_my_setup(folder_path & "settings_backup_" & Now.ToString("yyMMdd HHmmss") & ".xml")
+
+            Dim arr As List(Of String) = IO.Directory.GetFiles(folder_path, "*.xml").ToList
+            arr.Sort()
+
+            Const save_file_max_count As Integer = 10
+            For i As Integer = 0 To arr.Count - 1 - save_file_max_count
+                Try
+                    IO.File.Delete(arr(i))
+                Catch
+                End Try
+            Next
+
+        Catch
+        End Try
+    End Sub
+
     '言語選択ドロップダウン
     Private Sub set_items_DropDownLang()
         ' Both dropdowns get the same items in the same order. The index swap in
@@ -31,13 +56,13 @@ Public Class RibbonTexTra
             Next
         Next
         For Each item As RibbonDropDownItem In DropDownLang1.Items
-            If item.Tag = My.Settings.language_original Then
+            If item.Tag = My.Settings.lang_org Then
                 DropDownLang1.SelectedItem = item
                 Exit For
             End If
         Next
         For Each item As RibbonDropDownItem In DropDownLang2.Items
-            If item.Tag = My.Settings.language_translation Then
+            If item.Tag = My.Settings.lang_trans Then
                 DropDownLang2.SelectedItem = item
                 Exit For
             End If
@@ -63,7 +88,7 @@ Public Class RibbonTexTra
                     For Each item As RibbonDropDownItem In .Items
                         ' language_original is still the old original here, so the target takes
                         ' the value the original had before this change.
-                        If item.Tag = My.Settings.language_original Then
+                        If item.Tag = My.Settings.lang_org Then
                             .SelectedItem = item
                             Exit For
                         End If
@@ -74,7 +99,7 @@ Public Class RibbonTexTra
                 'Form1のDropDownの選択が翻訳先側の場合→翻訳先と反対の言語を選択状態にする
                 With DropDownLang1
                     For Each item As RibbonDropDownItem In .Items
-                        If item.Tag = My.Settings.language_translation Then
+                        If item.Tag = My.Settings.lang_trans Then
                             .SelectedItem = item
                             Exit For
                         End If
@@ -86,8 +111,8 @@ Public Class RibbonTexTra
 
         Dim mysetting = My.Settings
         ' The pair is saved on every change, so the next session restores the last selection.
-        mysetting.language_original = language_1
-        mysetting.language_translation = language_2
+        mysetting.lang_org = language_1
+        mysetting.lang_trans = language_2
         mysetting.Save()
 
     End Sub
@@ -237,7 +262,7 @@ Public Class RibbonTexTra
 
     'ヘルプ開く
     Private Sub Buttonヘルプ_Click(sender As Object, e As RibbonControlEventArgs) Handles Buttonヘルプ.Click
-        open_ヘルプ(Nothing)
+        open_ヘルプ()
     End Sub
 
     'ファイル保存

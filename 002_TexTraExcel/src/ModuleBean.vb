@@ -282,6 +282,14 @@ Public Module ModuleBean
             _text_trans = text_trans
         End Sub
 
+        Public Sub New(page As Integer, text_org As String, text_trans As String)
+            Me.New(text_org, text_trans)
+            Me.page = page
+        End Sub
+
+        ''' <summary>原文のあるページ（スライド）番号</summary>
+        Public Property page As Integer
+
         Public Property text_org() As String
             Set(ByVal Value As String)
                 _text_org = Value

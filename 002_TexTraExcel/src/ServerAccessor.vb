@@ -201,6 +201,13 @@ Module ServerAccessor
     End Function
 
     ''' <summary>
+    ''' 自動翻訳（結果の1件を返す）
+    ''' </summary>
+    Friend Function get_auto_trans_single(ByVal text As String, ByVal lang_org As ModuleConstants.Language, ByVal lang_trans As ModuleConstants.Language, Optional ByRef err_resp_bean As APIResponseBean = Nothing) As APIResponseBean
+        Return get_auto_trans(text, lang_org, lang_trans, err_resp_bean)(0)
+    End Function
+
+    ''' <summary>
     ''' 自動翻訳
     ''' </summary>
     ''' <param name="search_bean"></param>

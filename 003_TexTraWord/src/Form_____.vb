@@ -98,7 +98,7 @@ Public Class Form登録_対訳
         ' Rows from the document skip the blank-row check and language detection. A mismatch here
         ' cannot be overridden.
         If Me._flg_text_from_editor Then
-            If dic_langs = My.Settings.lang_org AndAlso dic_langt = My.Settings.lang_trs Then
+            If dic_langs = My.Settings.lang_org AndAlso dic_langt = My.Settings.lang_trans Then
                 Return True
             End If
             MsgBox(My.Resources.mes_1707, MsgBoxStyle.Critical)
@@ -160,7 +160,15 @@ Public Class Form登録_対訳
     Private Sub Button翻訳文を取込_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button翻訳文を取込.Click
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-        Dim list As List(Of TextInfo) = ModuleWordDoc.get_list_text_info()
+        set_text_info(get_list_text_info())
+
+        Cursor.Current = System.Windows.Forms.Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' 原文と訳文の組を対訳の一覧に入れる
+    ''' </summary>
+    Public Sub set_text_info(ByVal list As List(Of TextInfo))
         Dim list_taiyaku As New List(Of TaiyakuInfo)
         For Each t As TextInfo In list
             ' Pairs missing either side are dropped rather than uploaded half empty.
@@ -179,8 +187,16 @@ Public Class Form登録_対訳
         If list_taiyaku.Count = 0 Then
             MsgBox(My.Resources.mes_1710, MsgBoxStyle.Exclamation)
         End If
+    End Sub
 
-        Cursor.Current = System.Windows.Forms.Cursors.Default
+    ''' <summary>
+    ''' 現在の言語で使える対訳辞書を選択肢に入れる
+    ''' </summary>
+    Public Sub set_dic()
+        Me.ComboBoxBunsho.Items.Clear()
+        For Each dic_info As TaiyakuDicInfo In CommonInfo.get_usable_taiyaku_dic()
+            add_taiyaku_info_to_combo(dic_info)
+        Next
     End Sub
 
 

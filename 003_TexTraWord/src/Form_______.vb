@@ -47,7 +47,7 @@ Public Class Form検索_対訳辞書
 
         '言語の初期選択
         Me.ComboBoxLangOrg.SelectedLanguage = CType(My.Settings.lang_org, ModuleConstants.Language)
-        Me.ComboBoxLangTrans.SelectedLanguage = CType(My.Settings.lang_trs, ModuleConstants.Language)
+        Me.ComboBoxLangTrans.SelectedLanguage = CType(My.Settings.lang_trans, ModuleConstants.Language)
 
         ' Set before any search assigns DataSource, so only the designer columns appear. They bind
         ' by DataPropertyName to row_num and name.

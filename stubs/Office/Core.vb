@@ -32,3 +32,32 @@ Namespace Microsoft.Office.Core
     End Class
 
 End Namespace
+
+Namespace Microsoft.Office.Core
+
+    Public Enum MsoTriState
+        msoTrue = -1
+        msoFalse = 0
+    End Enum
+
+    Public Enum MsoFillType
+        msoFillSolid = 1
+        msoFillPatterned = 2
+        msoFillGradient = 3
+        msoFillTextured = 4
+        msoFillBackground = 5
+        msoFillPicture = 6
+    End Enum
+
+    Public Enum MsoTextureType
+        msoTexturePreset = 1
+        msoTextureUserDefined = 2
+    End Enum
+
+    Public Enum MsoGradientColorType
+        msoGradientOneColor = 1
+        msoGradientTwoColors = 2
+        msoGradientPresetColors = 3
+    End Enum
+
+End Namespace

@@ -556,3 +556,29 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
 End Namespace
+
+Namespace Microsoft.Office.Interop.Excel
+
+    ''' <summary>A drawing on a sheet. The stand-in's sheets hold none.</summary>
+    Public Class Shape
+        Public Property Name As String
+        Public Property Type As Global.Microsoft.Office.Core.MsoShapeType
+        Public ReadOnly Property GroupItems As New List(Of Shape)
+        Public Property TopLeftCell As Range
+        Public Property BottomRightCell As Range
+        Public ReadOnly Property TextFrame As New TextFrame
+    End Class
+
+    Public Class TextFrame
+        Private ReadOnly _characters As New Characters
+
+        Public Function Characters() As Characters
+            Return _characters
+        End Function
+    End Class
+
+    Public Class Characters
+        Public Property Text As String
+    End Class
+
+End Namespace
