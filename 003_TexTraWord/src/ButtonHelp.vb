@@ -32,7 +32,7 @@ Public Class ButtonHelp
                 'URLが複数ヘルプファイルのオープンをサブメニューに表示
                 Dim mnu As New ContextMenuStrip
                 For Each arg As String In func_args_list
-                    open_ヘルプ_args = help_item_name(arg)
+                    open_ヘルプ_args = get_help_item_name(arg)
                     If Not String.IsNullOrWhiteSpace(open_ヘルプ_args) Then
                         With mnu.Items.Add(open_ヘルプ_args)
                             .Tag = arg

@@ -35,6 +35,7 @@ Class ComboBoxLanguage
     End Sub
 
 
+    Public Property ForOrg As Boolean
     Public Property InsertBlank As Boolean
     Public Property InitialSelectedLanguage As Language = Language.none
 
@@ -64,7 +65,7 @@ Class ComboBoxLanguage
             If lang_val = Language.none Then
                 Continue For
             End If
-            Me.Items.Add(New ComboItem(lang_val, 言語名(CInt(lang_val))))
+            Me.Items.Add(New ComboItem(lang_val, get_言語名(CInt(lang_val))))
         Next
 
     End Sub

@@ -57,7 +57,7 @@ Module CommonInfo
         response_bean = New ServerAccessor.APIResponseBean
         ' Language.none means "use the pair saved in the user settings".
         lang_org = If(lang_org <> ModuleConstants.Language.none, lang_org, My.Settings.lang_org)
-        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.lang_trs)
+        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.lang_trans)
         ' The cached list is reused only when refresh is False and the pair matches the one it was
         ' built for.
         If refresh = False AndAlso lang_org = _lang_org_usable_dic_term AndAlso lang_trans = _lang_trans_usable_dic_term AndAlso IsNothing(_list_dic_term_use) = False Then
@@ -124,7 +124,7 @@ Module CommonInfo
     Public Function get_usable_taiyaku_dic(Optional lang_org As ModuleConstants.Language = ModuleConstants.Language.none, Optional lang_trans As ModuleConstants.Language = ModuleConstants.Language.none, Optional ByRef resp_bean As APIResponseBean = Nothing, Optional refresh As Boolean = True) As List(Of TaiyakuDicInfo)
         resp_bean = New ServerAccessor.APIResponseBean
         lang_org = If(lang_org <> ModuleConstants.Language.none, lang_org, My.Settings.lang_org)
-        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.lang_trs)
+        lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.lang_trans)
         If refresh = False AndAlso lang_org = _lang_org_usable_dic_taiyaku AndAlso lang_trans = _lang_trans_usable_dic_taiyaku AndAlso IsNothing(_list_dic_term_use) = False Then
             Return _list_dic_taiyaku_use
         End If

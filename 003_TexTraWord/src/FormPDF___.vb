@@ -62,7 +62,7 @@ Public Class FormPDF読込み
     Private Sub Button読込み_Click(sender As Object, e As EventArgs) Handles Button読込み.Click
         ' The paragraph builder reads this shared field through FormPDF読込み._lang to decide how
         ' lines are joined, so it must be set before load_pdf_file runs.
-        _lang = If(RadioButtonJA.Checked, ModuleConstants.Language.日本語, ModuleConstants.Language.英語)
+        _lang = If(RadioButtonJA.Checked, ModuleConstants.Language.ja, ModuleConstants.Language.en)
 
         ' Nothing means an error or cancel that has already been reported. The dialog stays open
         ' so the user can try again.

@@ -13,6 +13,15 @@ Public Module ModuleConstants
         両方 = 3
     End Enum
 
+    ''' <summary>
+    ''' 翻訳の対象（リボンの翻訳メニューの順）
+    ''' </summary>
+    Public Enum 対象
+        選択部分
+        選択含むページ
+        全体
+    End Enum
+
 
     ''' <summary>
     ''' Values are distinct bits, so they can be ORed together.

@@ -19,7 +19,7 @@ Module ModuleWordDoc
     ''' </summary>
     ''' <param name="include_hidden_text"></param>
     ''' <returns></returns>
-    Public Function get_range_selected(Optional ByVal include_hidden_text As Boolean = True) As Range
+    Public Function get_range_selected(Optional ByVal include_hidden_text As Boolean = True) As Word.Range
         Try
             Return APP_WD.Selection.Range
         Catch
@@ -33,7 +33,7 @@ Module ModuleWordDoc
     ''' <param name="include_hidden_text"></param>
     ''' <returns></returns>
     Public Function get_selected_text(Optional ByVal include_hidden_text As Boolean = True) As String
-        Dim rng As Range = get_range_selected()
+        Dim rng As Word.Range = get_range_selected()
         ' With no selection this returns Nothing, not "".
         If IsNothing(rng) Then Return Nothing
         Return rng.Text
@@ -46,7 +46,7 @@ Module ModuleWordDoc
     ''' <param name="ind_end"></param>
     ''' <param name="include_hidden_text"></param>
     ''' <returns></returns>
-    Public Function get_range(ByVal ind_start As Integer, Optional ByVal ind_end As Integer = -1, Optional ByVal include_hidden_text As Boolean = True) As Range
+    Public Function get_range(ByVal ind_start As Integer, Optional ByVal ind_end As Integer = -1, Optional ByVal include_hidden_text As Boolean = True) As Word.Range
         ' With no end given, the range is collapsed at ind_start.
         If ind_end < 0 Then ind_end = ind_start
         Dim rng As Word.Range = Nothing
@@ -64,8 +64,8 @@ Module ModuleWordDoc
         Return rng
     End Function
 
-    Public Function get_range_doc(Optional ByVal include_hidden_text As Boolean = True) As Range
-        Dim rng As Range = APP_WD.ActiveDocument.Range()
+    Public Function get_range_doc(Optional ByVal include_hidden_text As Boolean = True) As Word.Range
+        Dim rng As Word.Range = APP_WD.ActiveDocument.Range()
         rng.TextRetrievalMode.IncludeHiddenText = include_hidden_text
         Return rng
     End Function
@@ -99,7 +99,7 @@ Module ModuleWordDoc
     ''' </summary>
     ''' <param name="rng"></param>
     ''' <returns></returns>
-    Public Function get_range_text(ByVal rng As Range) As String
+    Public Function get_range_text(ByVal rng As Word.Range) As String
         ' Whitespace-only text returns "", the same as no range.
         If IsNothing(rng) OrElse String.IsNullOrWhiteSpace(rng.Text) Then Return ""
         Return rng.Text
@@ -160,10 +160,10 @@ Module ModuleWordDoc
     ''' page numbers. Each step is a COM call, so the cost grows with page length. The wait cursor
     ''' is set again on each step.
     ''' </summary>
-    Public Function get_page_range(ByVal rng_target As Range) As Range
+    Public Function get_page_range(ByVal rng_target As Word.Range) As Word.Range
         ' The page is taken from the end of the target range.
         Dim ind_page As Integer = CInt(rng_target.Information(WdInformation.wdActiveEndPageNumber))
-        Dim rng As Range = get_range(rng_target.Start)
+        Dim rng As Word.Range = get_range(rng_target.Start)
         While rng.MoveEnd(WdUnits.wdCharacter, 1) = 1
             Cursor.Current = Cursors.WaitCursor
             If rng.Information(WdInformation.wdActiveEndPageNumber) <> ind_page Then
@@ -172,7 +172,7 @@ Module ModuleWordDoc
             End If
         End While
         rng.Start = rng.End
-        Dim rng_bt As Range = get_range(rng_target.Start)
+        Dim rng_bt As Word.Range = get_range(rng_target.Start)
         While rng_bt.MoveEnd(WdUnits.wdCharacter, -1) = -1
             Cursor.Current = Cursors.WaitCursor
             If rng_bt.Information(WdInformation.wdActiveEndPageNumber) <> ind_page Then
@@ -205,7 +205,7 @@ Module ModuleWordDoc
     ''' <param name="target"></param>
     Public Sub 翻訳(ByVal target As Integer)
         Cursor.Current = Cursors.WaitCursor
-        Dim rng_target As Range = Nothing
+        Dim rng_target As Word.Range = Nothing
         Select Case target
             Case 対象.選択部分
                 rng_target = get_range_selected()
@@ -216,11 +216,11 @@ Module ModuleWordDoc
         End Select
 
         Cursor.Current = Cursors.WaitCursor
-        Dim rng As Range = get_range(rng_target.Start)
+        Dim rng As Word.Range = get_range(rng_target.Start)
         rng.MoveEnd(WdUnits.wdCharacter, 1)
         Dim ind_org As Integer = rng_target.Start
         Dim lang_org As Language = CType(My.Settings.lang_org, Language)
-        Dim lang_trs As Language = CType(My.Settings.lang_trs, Language)
+        Dim lang_trs As Language = CType(My.Settings.lang_trans, Language)
         Dim doc As Document = APP_WD.ActiveDocument
 
         Do
@@ -230,7 +230,7 @@ Module ModuleWordDoc
             If LIST_RETURN_CHAR.Contains(rng.Text) OrElse rng.InlineShapes.Count > 0 OrElse rng.End > rng_target.End Then
                 ' The end is reduced by one so that the break character itself is neither sent nor
                 ' replaced.
-                Dim rng_text As Range = get_range(ind_org, rng.End - 1)
+                Dim rng_text As Word.Range = get_range(ind_org, rng.End - 1)
                 Dim txt_org As String = trim(rng_text.Text)
                 ' Carriage returns inside the segment are sent as line feeds.
                 txt_org = Replace(txt_org, CHAR_RETURN, vbLf)
@@ -305,9 +305,9 @@ PASS_目次内:
     ''' <param name="rng"></param>
     ''' <param name="doc"></param>
     ''' <returns></returns>
-    Private Function is_in_Mokuji(ByVal rng As Range, ByVal doc As Document) As Boolean
+    Private Function is_in_Mokuji(ByVal rng As Word.Range, ByVal doc As Document) As Boolean
         For Each toc As TableOfContents In doc.TablesOfContents
-            Dim rng_目次 As Range = toc.Range
+            Dim rng_目次 As Word.Range = toc.Range
             ' The bounds are inclusive, so a range that only touches the table of contents counts
             ' as inside it.
             If rng.Start <= rng_目次.End AndAlso rng.End >= rng_目次.Start Then

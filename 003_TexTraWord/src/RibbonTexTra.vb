@@ -413,7 +413,7 @@ Public Class RibbonTexTra
     ''' </summary>
     Private Function set_辞書メニュー_言語(ByVal itm_parent As ToolStripMenuItem) As Language()
         '(1)設定  辞書　⇔　文書言語
-        Dim langs_default() As Language = {CType(My.Settings.lang_org, Language), CType(My.Settings.lang_trs, Language)}
+        Dim langs_default() As Language = {CType(My.Settings.lang_org, Language), CType(My.Settings.lang_trans, Language)}
         Dim lang_org As Language = langs_default(0)
         Dim lang_trs As Language = langs_default(1)
         Dim str_langname_org = get_言語名(lang_org)
@@ -499,7 +499,7 @@ Public Class RibbonTexTra
     ''' sites to the top level of the menu.
     ''' </summary>
     Private Sub add_web_menu(ByVal menu As ContextMenuStrip, ByVal item_property As ToolStripMenuItem)   'ネットで検索するプロパティメニューを作成
-        Dim langs_default() As Language = {CType(My.Settings.lang_org, Language), CType(My.Settings.lang_trs, Language)}
+        Dim langs_default() As Language = {CType(My.Settings.lang_org, Language), CType(My.Settings.lang_trans, Language)}
         ' The search language persists across menus and starts as the ribbon's source language.
         Dim web_lang__ = If(_web_lang <> Language.none, _web_lang, CType(My.Settings.lang_org, Language))
         Me._web_lang = web_lang__
@@ -736,7 +736,7 @@ Public Class RibbonTexTra
 
     '***** F)ヘルプ *****
     Private Sub Buttonヘルプ_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Buttonヘルプ.Click
-        open_ヘルプ(Nothing)
+        open_ヘルプ()
     End Sub
     ''' <summary>
     ''' Handles both dropdowns and saves the resulting pair.
@@ -762,7 +762,7 @@ Public Class RibbonTexTra
             Else '(lang area2)
                 With DropDownLang1
                     For Each item In .Items
-                        If item.Tag = My.Settings.lang_trs Then
+                        If item.Tag = My.Settings.lang_trans Then
                             .SelectedItem = item
                             Exit For
                         End If
@@ -774,7 +774,7 @@ Public Class RibbonTexTra
 
         With My.Settings
             .lang_org = lang1
-            .lang_trs = lang2
+            .lang_trans = lang2
             ' The pair is saved at once, so other code reading My.Settings sees the new pair
             ' immediately.
             .Save()
@@ -813,7 +813,7 @@ Public Class RibbonTexTra
         ' The UI culture is taken from Word's UI language before any resources are applied.
         Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(lid)
         '-- localize --
-        Dim resources As New ComponentModel.ComponentResourceManager(GetType(RibbonTexTra))
+        Dim resources As New System.ComponentModel.ComponentResourceManager(GetType(RibbonTexTra))
         resources.ApplyResources(Me.ButtonInputVoice, "ButtonInputVoice")
         resources.ApplyResources(Me.ButtonReplaceLang, "ButtonReplaceLang")
         resources.ApplyResources(Me.ButtonTranslate, "ButtonTranslate")
@@ -841,9 +841,9 @@ Public Class RibbonTexTra
             Next
         Next
         '-- default --
-        If My.Settings.lang_org = My.Settings.lang_trs Then
+        If My.Settings.lang_org = My.Settings.lang_trans Then
             My.Settings.lang_org = Language.ja
-            My.Settings.lang_trs = Language.en
+            My.Settings.lang_trans = Language.en
         End If
         For Each lang1 In DropDownLang1.Items
             If lang1.Tag = My.Settings.lang_org Then
@@ -851,7 +851,7 @@ Public Class RibbonTexTra
             End If
         Next
         For Each lang2 In DropDownLang2.Items
-            If lang2.Tag = My.Settings.lang_trs Then
+            If lang2.Tag = My.Settings.lang_trans Then
                 DropDownLang2.SelectedItem = lang2
             End If
         Next

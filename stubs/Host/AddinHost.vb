@@ -50,6 +50,10 @@ Public Module AddinHost
                 If document Is Nothing Then xl.Workbooks.Add() Else xl.Workbooks.Open(document)
                 xl.ActiveWorkbook.Sheets(1).Activate()
                 app = xl : factory = New Microsoft.Office.Tools.Excel.ApplicationFactory
+            Case "word"
+                Dim wd As New Microsoft.Office.Interop.Word.Application
+                If document Is Nothing Then wd.Documents.Add() Else wd.Documents.Open(document)
+                app = wd : factory = New Microsoft.Office.Tools.Word.ApplicationFactory
         End Select
 
         Activator.CreateInstance(asm.GetType(part(2) & "." & part(3)), factory, app)
