@@ -3,9 +3,7 @@ Imports Microsoft.Office.Interop
 
 Public Class ModulePPTests
 
-    ''' <summary>The add-in started once by the host stand-in, as Office starts it.</summary>
-    Friend Shared ReadOnly Loaded As Host.AddinHost.LoadedAddin = Host.AddinHost.start("powerpoint")
-    Friend Shared ReadOnly App As PowerPoint.Application = Loaded.Application
+    Friend Shared ReadOnly App As PowerPoint.Application = Started.Loaded.Application
 
     ''' <summary>Opens a presentation written in the host's plain text form.</summary>
     Friend Shared Function open(ParamArray lines As String()) As PowerPoint.Presentation
