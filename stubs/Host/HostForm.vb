@@ -65,7 +65,7 @@ Public Class HostForm
         ElseIf TypeOf ctl Is RibbonDropDown Then
             Dim rd = CType(ctl, RibbonDropDown)
             Dim c As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Name = rd.Name, .Width = 150}
-            AddHandler c.SelectionChangeCommitted, Sub() run(Sub() rd.RaiseSelectionChanged(c.SelectedIndex))
+            AddHandler c.SelectedIndexChanged, Sub() If Not _updating Then run(Sub() rd.RaiseSelectionChanged(c.SelectedIndex))
             _sync.Add(Sub()
                           c.Items.Clear()
                           c.Items.AddRange(rd.Items.Select(Function(i) CObj(i.Label)).ToArray)
@@ -139,7 +139,7 @@ Public Class HostForm
         Dim grid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False}
         _view.Controls.Add(grid)
         _view.Controls.Add(sheets)
-        AddHandler sheets.SelectionChangeCommitted, Sub() run(Sub() app.Sheets(sheets.SelectedIndex + 1).Activate())
+        AddHandler sheets.SelectedIndexChanged, Sub() If Not _updating Then run(Sub() app.Sheets(sheets.SelectedIndex + 1).Activate())
         AddHandler grid.CellEndEdit, Sub(s, e) app.ActiveSheet.Cells(e.RowIndex + 1, e.ColumnIndex + 1).Value = grid(e.ColumnIndex, e.RowIndex).Value
         AddHandler grid.SelectionChanged,
             Sub()
