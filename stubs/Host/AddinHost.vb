@@ -24,10 +24,21 @@ Public Module AddinHost
             Console.Error.WriteLine("Host <powerpoint|excel|word> [document]")
             Environment.Exit(2)
         End If
-        Application.EnableVisualStyles()
-        Dim loaded = start(args(0).ToLower, If(args.Length > 1, IO.Path.GetFullPath(args(1)), Nothing))
-        Application.Run(New HostForm(loaded))
+        ' Like Office, the add-in runs in an application domain of its own, which has no entry
+        ' assembly: the add-in's My.Application then describes the add-in itself.
+        Dim domain = AppDomain.CreateDomain(args(0), Nothing, AppDomain.CurrentDomain.SetupInformation)
+        CType(domain.CreateInstanceAndUnwrap(GetType(Runner).Assembly.FullName, GetType(Runner).FullName), Runner).run(args)
     End Sub
+
+    Public Class Runner
+        Inherits MarshalByRefObject
+
+        Public Sub run(ByVal args As String())
+            Application.EnableVisualStyles()
+            Dim loaded = start(args(0).ToLower, If(args.Length > 1, IO.Path.GetFullPath(args(1)), Nothing))
+            Application.Run(New HostForm(loaded))
+        End Sub
+    End Class
 
     ''' <summary>Loads the add-in of the given kind into a new stand-in application.</summary>
     Public Function start(ByVal kind As String, Optional ByVal document As String = Nothing) As LoadedAddin
@@ -36,7 +47,7 @@ Public Module AddinHost
         If asm Is Nothing Then
             asm = Reflection.Assembly.LoadFrom(IO.Path.Combine(repository_root(), part(0), "src", "bin", "Debug", "net48", part(1) & ".dll"))
         End If
-        register(part(4), part(1), IO.Path.GetDirectoryName(asm.Location))
+        register(part(4), part(1), IO.Path.GetDirectoryName(New Uri(asm.CodeBase).LocalPath))
 
         Dim app As Object = Nothing
         Dim factory As Object = Nothing

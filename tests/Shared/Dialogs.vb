@@ -1,0 +1,34 @@
+''' <summary>
+''' Answers the modal dialogs that the code under test opens (message boxes, file dialogs, forms),
+''' so that no test waits on one; their texts are kept in Seen.
+''' </summary>
+Public Module Dialogs
+    Public ReadOnly Seen As New List(Of String)
+    ''' <summary>The answers given in turn; OK once none is left.</summary>
+    Public ReadOnly Answers As New Queue(Of DialogResult)
+    <ThreadStatic> Private _timer As Timer
+
+    ''' <summary>Starts answering on this thread, with no dialog seen yet.</summary>
+    Public Sub watch(ParamArray answers_in_turn As DialogResult())
+        Seen.Clear()
+        Answers.Clear()
+        For Each a In answers_in_turn
+            Answers.Enqueue(a)
+        Next
+        If _timer Is Nothing Then
+            _timer = New Timer With {.Interval = 100}
+            AddHandler _timer.Tick, AddressOf answer
+            _timer.Start()
+        End If
+    End Sub
+
+    Private Sub answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+            If Not f.Modal Then Continue For
+            ' A message box keeps its message in a field of its own.
+            Dim field = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Seen.Add(If(field Is Nothing, f.Text, CStr(field.GetValue(f))))
+            f.DialogResult = If(Answers.Count > 0, Answers.Dequeue, DialogResult.OK)
+        Next
+    End Sub
+End Module
