@@ -70,6 +70,8 @@ Public Class FormProgress
             ' These handlers are methods of the front instance, so they read the front's _closed,
             ' cancel and flag fields, not the dialog's.
             AddHandler .Activated, AddressOf FormProgress_Activated
+            ' Mono raises no Activated for a dialog shown on this thread; Shown signals it there.
+            AddHandler .Shown, AddressOf FormProgress_Activated
             AddHandler .ButtonCancel.Click, AddressOf ButtonClose_Click
             AddHandler .FormClosing, AddressOf FormProgress_FormClosing
 
