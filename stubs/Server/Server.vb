@@ -291,7 +291,10 @@ Public Module Server
             Dim core = m.Groups(2).Value
             sb.Append(m.Groups(1).Value)
             Dim hit = memory.LastOrDefault(Function(e) collapse(e(0)) = collapse(core) AndAlso core <> "")
-            sb.Append(If(hit IsNot Nothing, hit(1), substitute(core, src, tgt, glossary)))
+            Dim translated = If(hit IsNot Nothing, hit(1), substitute(core, src, tgt, glossary))
+            ' Sentences of a space-delimited language are set apart by a space.
+            If Not UNSPACED.Contains(tgt.ToLower) AndAlso sb.Length > 0 AndAlso Not Char.IsWhiteSpace(sb(sb.Length - 1)) AndAlso translated <> "" Then sb.Append(" ")
+            sb.Append(translated)
             sb.Append(m.Groups(3).Value)
         Next
         Return sb.ToString
