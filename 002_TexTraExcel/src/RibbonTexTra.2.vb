@@ -4,12 +4,8 @@ Imports Microsoft.Office.Tools.Ribbon
 Imports Office = Microsoft.Office.Core
 Imports Excel = Microsoft.Office.Interop.Excel
 
-Public Class RibbonTexTra
+Partial Public Class RibbonTexTra
 
-
-    Private Sub RibbonTexTra_Load(ByVal sender As System.Object, ByVal e As RibbonUIEventArgs) Handles MyBase.Load
-
-    End Sub
 
     ''' <summary>
     ''' Puts both language pairs back to the "→" direction.
@@ -43,17 +39,39 @@ Public Class RibbonTexTra
 
     Private Sub btnAPIwindow_Click(sender As Object, e As RibbonControlEventArgs) Handles btnAPIwindow.Click
         ' Opens a new modeless window on every click, so repeated clicks open several copies.
-        Dim form1 As New API()
-        form1.Show()
+        ButtonAPI_Click(sender, e)
     End Sub
 
     Private Sub btnTerm_Click(sender As Object, e As RibbonControlEventArgs) Handles btnTerm.Click
-        Dim form1 As New Term()
+        Dim form1 As New FormProperty()
+        form1.init_tab_panel = form1.TabPage用語集
         form1.Show()
     End Sub
 
     Private Sub btnOthers_Click(sender As Object, e As RibbonControlEventArgs) Handles btnOthers.Click
-        Dim form1 As New Others()
-        form1.Show()
+        Buttonその他_Click(sender, e)
+    End Sub
+
+    ''' <summary>矢印のボタン（クリックされた側）が示す向きの言語の組をドロップダウンで選び、保存する。</summary>
+    Private ReadOnly Property Log As RibbonTexTra
+        Get
+            Return Me
+        End Get
+    End Property
+
+    Private ReadOnly _arrows_shown As New Dictionary(Of RibbonButton, String)
+
+    Private Sub ChangeLangPair()
+        For Each btn In {btn_lang_changeEn_Ja, btn_lang_changeJa_Ch}
+            Dim shown As String = "→"
+            _arrows_shown.TryGetValue(btn, shown)
+            If shown = btn.Label Then Continue For
+            _arrows_shown(btn) = btn.Label
+            Dim pair = If(btn Is btn_lang_changeEn_Ja, {Language.en, Language.ja}, {Language.ja, Language.cn})
+            If btn.Label = "←" Then Array.Reverse(pair)
+            DropDownLang1.SelectedItem = DropDownLang1.Items.First(Function(i) i.Tag = pair(0))
+            DropDownLang2.SelectedItem = DropDownLang2.Items.First(Function(i) i.Tag = pair(1))
+            DropDownLang1_SelectionChanged(btn, Nothing)
+        Next
     End Sub
 End Class

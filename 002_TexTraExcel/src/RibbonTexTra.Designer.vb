@@ -60,6 +60,11 @@ Partial Class RibbonTexTra
         Me.Buttonアプリケーション設定 = Me.Factory.CreateRibbonButton
         Me.ButtonHelp = Me.Factory.CreateRibbonButton
         Me.Buttonその他 = Me.Factory.CreateRibbonButton
+        Me.btn_lang_changeEn_Ja = Me.Factory.CreateRibbonButton
+        Me.btn_lang_changeJa_Ch = Me.Factory.CreateRibbonButton
+        Me.btnAPIwindow = Me.Factory.CreateRibbonButton
+        Me.btnTerm = Me.Factory.CreateRibbonButton
+        Me.btnOthers = Me.Factory.CreateRibbonButton
         Me.Tab1.SuspendLayout()
         Me.GroupTrans.SuspendLayout()
         Me.GroupProperty.SuspendLayout()
@@ -82,6 +87,8 @@ Partial Class RibbonTexTra
         Me.GroupTrans.Items.Add(Me.DropDownLang1)
         Me.GroupTrans.Items.Add(Me.DropDownLang2)
         Me.GroupTrans.Items.Add(Me.ButtonReplaceLang)
+        Me.GroupTrans.Items.Add(Me.btn_lang_changeEn_Ja)
+        Me.GroupTrans.Items.Add(Me.btn_lang_changeJa_Ch)
         Me.GroupTrans.Items.Add(Me.Separator2)
         Me.GroupTrans.Items.Add(Me.ComboBox訳文列)
         Me.GroupTrans.Items.Add(Me.CheckBox右隣)
@@ -155,6 +162,9 @@ Partial Class RibbonTexTra
         Me.GroupProperty.Items.Add(Me.Buttonアプリケーション設定)
         Me.GroupProperty.Items.Add(Me.ButtonHelp)
         Me.GroupProperty.Items.Add(Me.Buttonその他)
+        Me.GroupProperty.Items.Add(Me.btnAPIwindow)
+        Me.GroupProperty.Items.Add(Me.btnTerm)
+        Me.GroupProperty.Items.Add(Me.btnOthers)
         resources.ApplyResources(Me.GroupProperty, "GroupProperty")
         Me.GroupProperty.Name = "GroupProperty"
         '
@@ -185,6 +195,31 @@ Partial Class RibbonTexTra
         resources.ApplyResources(Me.Buttonその他, "Buttonその他")
         Me.Buttonその他.Name = "Buttonその他"
         Me.Buttonその他.ShowImage = True
+        '
+        'btn_lang_changeEn_Ja
+        '
+        resources.ApplyResources(Me.btn_lang_changeEn_Ja, "btn_lang_changeEn_Ja")
+        Me.btn_lang_changeEn_Ja.Name = "btn_lang_changeEn_Ja"
+        '
+        'btn_lang_changeJa_Ch
+        '
+        resources.ApplyResources(Me.btn_lang_changeJa_Ch, "btn_lang_changeJa_Ch")
+        Me.btn_lang_changeJa_Ch.Name = "btn_lang_changeJa_Ch"
+        '
+        'btnAPIwindow
+        '
+        resources.ApplyResources(Me.btnAPIwindow, "btnAPIwindow")
+        Me.btnAPIwindow.Name = "btnAPIwindow"
+        '
+        'btnTerm
+        '
+        resources.ApplyResources(Me.btnTerm, "btnTerm")
+        Me.btnTerm.Name = "btnTerm"
+        '
+        'btnOthers
+        '
+        resources.ApplyResources(Me.btnOthers, "btnOthers")
+        Me.btnOthers.Name = "btnOthers"
         '
         'RibbonTexTra
         '
@@ -219,4 +254,9 @@ Partial Class RibbonTexTra
     Friend WithEvents CheckBox右隣 As Microsoft.Office.Tools.Ribbon.RibbonCheckBox
     Friend WithEvents Buttonシート翻訳 As Microsoft.Office.Tools.Ribbon.RibbonButton
     Friend WithEvents Button翻訳_結合 As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents btn_lang_changeEn_Ja As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents btn_lang_changeJa_Ch As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents btnAPIwindow As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents btnTerm As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents btnOthers As Microsoft.Office.Tools.Ribbon.RibbonButton
 End Class

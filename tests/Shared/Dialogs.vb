@@ -10,6 +10,7 @@ Public Module Dialogs
 
     ''' <summary>Starts answering on this thread, with no dialog seen yet.</summary>
     Public Sub watch(ParamArray answers_in_turn As DialogResult())
+        If Started.Loaded Is Nothing Then Return
         Seen.Clear()
         Answers.Clear()
         For Each a In answers_in_turn
@@ -24,7 +25,8 @@ Public Module Dialogs
 
     Private Sub answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-            If Not f.Modal Then Continue For
+            ' The progress dialog closes itself when the work is done.
+            If Not f.Modal OrElse f.GetType.Name = "FormProgress" Then Continue For
             ' A message box keeps its message in a field of its own.
             Dim field = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Seen.Add(If(field Is Nothing, f.Text, CStr(field.GetValue(f))))
