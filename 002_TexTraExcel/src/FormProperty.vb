@@ -230,6 +230,8 @@ Public Class FormProperty
                         .TabPages.Add(Me.TabPage翻訳メモリ検索)
                     Case パネル.機械翻訳
                         .TabPages.Add(Me.TabPage機械翻訳)
+                    Case パネル.言語
+                        .TabPages.Add(Me.TabPage言語)
                     Case パネル.バックアップ
                         .TabPages.Add(Me.TabPageバックアップ)
                 End Select
@@ -243,7 +245,7 @@ Public Class FormProperty
         Me.DataGridView翻訳メモリ.AutoGenerateColumns = False
         Me.DataGridView機械翻訳.AutoGenerateColumns = False
 
-        Call Me.select_property_panel({パネル.言語, パネル.翻訳メモリ, パネル.機械翻訳, パネル.バックアップ}.ToList)
+        Call Me.select_property_panel({パネル.言語, パネル.用語集, パネル.翻訳メモリ, パネル.機械翻訳, パネル.バックアップ}.ToList)
 
         With Me.TabControlProperty
             .Top = 2

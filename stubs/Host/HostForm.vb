@@ -25,7 +25,7 @@ Public Class HostForm
         Controls.Add(_ribbon_panel)
         For Each rtab In loaded.Ribbon.Tabs
             For Each group In rtab.Groups
-                Dim box As New FlowLayoutPanel With {.AutoSize = True, .BorderStyle = BorderStyle.FixedSingle, .WrapContents = False}
+                Dim box As New FlowLayoutPanel With {.AutoSize = True, .BorderStyle = BorderStyle.FixedSingle, .MaximumSize = New Size(1150, 0)}
                 box.Controls.Add(New Label With {.Text = rtab.Label & " / " & group.Label, .AutoSize = True})
                 For Each ctl In group.Items
                     Dim c = make_control(ctl)
