@@ -7,6 +7,7 @@ Public Module Dialogs
     ''' <summary>The answers given in turn; OK once none is left.</summary>
     Public ReadOnly Answers As New Queue(Of DialogResult)
     <ThreadStatic> Private _timer As Timer
+    Private ReadOnly _answered As New HashSet(Of Form)
 
     ''' <summary>Starts answering on this thread, with no dialog seen yet.</summary>
     Public Sub watch(ParamArray answers_in_turn As DialogResult())
@@ -27,10 +28,19 @@ Public Module Dialogs
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
             ' The progress dialog closes itself when the work is done.
             If Not f.Modal OrElse f.GetType.Name = "FormProgress" Then Continue For
+            ' One still open after its answer (a file dialog with no file chosen) is cancelled.
+            If _answered.Contains(f) Then f.DialogResult = DialogResult.Cancel : Continue For
+            _answered.Add(f)
             ' A message box keeps its message in a field of its own.
             Dim field = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Seen.Add(If(field Is Nothing, f.Text, CStr(field.GetValue(f))))
-            f.DialogResult = If(Answers.Count > 0, Answers.Dequeue, DialogResult.OK)
+            Dim result = If(Answers.Count > 0, Answers.Dequeue, DialogResult.OK)
+            ' OK is its accept button's click, which a file dialog needs to take its file name.
+            If result = DialogResult.OK AndAlso f.AcceptButton IsNot Nothing Then
+                f.BeginInvoke(New MethodInvoker(AddressOf f.AcceptButton.PerformClick))
+            Else
+                f.DialogResult = result
+            End If
         Next
     End Sub
 End Module

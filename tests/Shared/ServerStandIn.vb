@@ -14,6 +14,8 @@ Public Module ServerStandIn
         settings("API_SECRET") = secret
         settings("API_server_URL") = "127.0.0.1:" & Port
         settings("API_protocol") = "http"
+        settings("dic_word_dont_use") = ""
+        settings("dic_taiyaku_dont_use") = ""
     End Sub
 
     Private Function start() As Process

@@ -1,0 +1,104 @@
+Imports Xunit
+Imports TexTraExcel
+Imports TexTraExcel.ModuleConstants
+
+''' <summary>The settings dialogs shared by the three add-ins, run in the Excel add-in.</summary>
+Public Class SettingsDialogsTests
+
+    Private Shared Function shown(Of T As Form)(ByVal f As T) As T
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub API設定は入力を確かめ接続できた設定だけを保存する()
+        ServerStandIn.use()
+        Dialogs.watch()
+        Dim f = shown(New FormAPI設定)
+        Assert.Equal("user01", f.TextBoxUserName.Text)
+        f.TextBoxKey.Text = ""
+        f.ButtonSave.PerformClick()
+        f.TextBoxKey.Text = "key-0001"
+        f.TextBoxProxyPort.Text = "80a"
+        f.ButtonSave.PerformClick()
+        f.TextBoxProxyPort.Text = ""
+        f.TextBoxSecret.Text = "wrong"
+        f.ButtonSave.PerformClick()
+        Assert.Equal("secret-0001", ModuleText.decrypt(TexTraExcel.My.Settings.API_SECRET))
+        f.TextBoxSecret.Text = "secret-0001"
+        f.ButtonSave.PerformClick()
+        Assert.Equal({ModuleUtils.get_message(1, 303), ModuleUtils.get_message(2, 306, 3)}, Dialogs.Seen.Take(2).ToArray)
+        Assert.StartsWith(TexTraExcel.My.Resources.Resources.mes_0307, Dialogs.Seen(2))
+        Assert.Equal(TexTraExcel.My.Resources.Resources.mes_0309, Dialogs.Seen(3))
+        Assert.NotEqual("secret-0001", TexTraExcel.My.Settings.API_SECRET)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub 書き出したAPI設定ファイルは暗号化され読み込むと元に戻る()
+        ServerStandIn.use()
+        Dialogs.watch()
+        Dim f = shown(New FormAPI設定)
+        f.Button出力設定.PerformClick()
+        f.Close()
+        Dim exported = IO.File.ReadAllText("APISettings.ini")
+        Assert.Contains("Param1", exported)
+        Assert.DoesNotContain("secret-0001", exported)
+        Dim ini = PATH_EXE & "api.ini"
+        For Each content In {exported, "NAME = user02" & vbLf & "APIKEY" & vbTab & "key-0002" & vbLf}
+            IO.File.WriteAllText(ini, content)
+            TexTraExcel.My.Settings.API_USER = ""
+            Dialogs.watch(DialogResult.Yes)
+            Assert.True(FormAPI設定.load_api_setting_from_app_folder())
+        Next
+        Assert.Equal({"user02", "key-0002", "secret-0001"}, {TexTraExcel.My.Settings.API_USER, TexTraExcel.My.Settings.API_KEY, ModuleText.decrypt(TexTraExcel.My.Settings.API_SECRET)})
+        IO.File.Delete(ini)
+    End Sub
+
+    <Fact>
+    Public Sub 画面パスワードは正しいときだけ通し初期化で消える()
+        Dialogs.watch()
+        Dim setter = shown(New FormAPI設定_パス設定(False))
+        setter.TextBoxPassword.Text = "pass-1"
+        setter.Button設定.PerformClick()
+        Assert.True(FormAPI設定_パス設定.need_password())
+        Assert.NotEqual("pass-1", TexTraExcel.My.Settings.API画面パスワード)
+        For Each typed In {"pass-2", "pass-1"}
+            Dim check = shown(New FormAPI設定_パス設定(True))
+            check.TextBoxPassword.Text = typed
+            check.Button設定.PerformClick()
+            Assert.Equal(typed = "pass-1", check.succeeded)
+        Next
+        Assert.Equal({TexTraExcel.My.Resources.Resources.mes_2005}, Dialogs.Seen.ToArray)
+        Dialogs.watch(DialogResult.OK)
+        shown(New FormAPI設定_パス設定(True)).ButtonReset.PerformClick()
+        Assert.False(FormAPI設定_パス設定.need_password())
+        Assert.Equal("", TexTraExcel.My.Settings.API_USER)
+    End Sub
+
+    <Fact>
+    Public Sub 設定画面は同じ言語の組を保存しない()
+        ServerStandIn.use()
+        Dialogs.watch()
+        Dim f = shown(New FormProperty)
+        f.ComboBoxLangOrg.SelectedLanguage = Language.en
+        f.ComboBoxLangTrans.SelectedLanguage = Language.en
+        f.ButtonSave.PerformClick()
+        Assert.Contains(TexTraExcel.My.Resources.Resources.mes_0004, Dialogs.Seen)
+        Assert.Same(f.TabPage言語, f.TabControlProperty.SelectedTab)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub 設定のバックアップから復元する()
+        Dim file = IO.Path.GetTempFileName()
+        TexTraExcel.My.Settings.dic_word_dont_use = "ja" & vbTab & "ko" & vbTab & "9999"
+        Assert.True(ModuleXML.save_my_setup(file))
+        TexTraExcel.My.Settings.dic_word_dont_use = ""
+        Assert.True(ModuleXML.load_my_setup(file))
+        Assert.Equal("ja" & vbTab & "ko" & vbTab & "9999", TexTraExcel.My.Settings.dic_word_dont_use)
+        TexTraExcel.My.Settings.dic_word_dont_use = ""
+    End Sub
+
+End Class
