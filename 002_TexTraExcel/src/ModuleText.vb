@@ -472,7 +472,7 @@ Module ModuleText
 
 #Region "繁体・簡体変換"
 
-    Private Declare Auto Sub LCMapString Lib "kernel32" (ByVal Locale As Integer, ByVal dwMapFlags As Integer, ByVal lpSrcStr As String, ByVal cchSrc As Integer, ByVal lpDestStr As String, ByVal cchDest As Integer)
+    Private Declare Unicode Sub LCMapString Lib "kernel32" (ByVal Locale As Integer, ByVal dwMapFlags As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal lpSrcStr As String, ByVal cchSrc As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal lpDestStr As String, ByVal cchDest As Integer)
     ''' <summary>
     ''' Windows API values. The flag chooses whether the mapping goes to simplified or traditional
     ''' script.
