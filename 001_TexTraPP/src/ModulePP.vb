@@ -77,11 +77,11 @@ Module ModulePP
                 End If
             Next
 
-            ' With 原文 only slides carrying the tag are kept. With 訳文 only slides without it are
+            ' With 原文 only slides without the tag are kept. With 訳文 only slides carrying it are
             ' kept.
-            If target = 出力対象.原文 AndAlso Not is_trans Then
+            If target = 出力対象.原文 AndAlso is_trans Then
                 Continue For
-            ElseIf target = 出力対象.訳文 AndAlso is_trans Then
+            ElseIf target = 出力対象.訳文 AndAlso Not is_trans Then
                 Continue For
             End If
 
