@@ -239,7 +239,7 @@ Module CommonInfo
             ' This stops quit from showing a prompt.
             app.DisplayAlerts = False
             app.quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
+            If System.Runtime.InteropServices.Marshal.IsComObject(app) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
             app = Nothing
 
             Dim int_version As Integer = 0

@@ -200,7 +200,7 @@ Module CommonInfo
             res_version = app.Version()
             app.DisplayAlerts = False
             app.quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
+            If System.Runtime.InteropServices.Marshal.IsComObject(app) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
             app = Nothing
 
             Dim res As Integer = 0

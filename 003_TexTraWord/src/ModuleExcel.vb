@@ -4,6 +4,16 @@ Imports Microsoft.Office.Interop.Excel
 
 Module ModuleExcel
 
+    ''' <summary>
+    ''' Releases only what is a COM object: under Mono, Excel's objects are plain ones, which
+    ''' Marshal.ReleaseComObject refuses.
+    ''' </summary>
+    Private NotInheritable Class Marshal
+        Public Shared Sub ReleaseComObject(ByVal o As Object)
+            If System.Runtime.InteropServices.Marshal.IsComObject(o) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(o)
+        End Sub
+    End Class
+
 #Region "Excel管理ツール"
 
     Private _work_sheet As Microsoft.Office.Interop.Excel.Worksheet

@@ -160,7 +160,7 @@ Public Class RibbonTexTra
                 ' Each two-character window is compared with both tags, and a match is deleted in
                 ' place.
                 While i <= num_chars
-                    Dim rg_temp As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range(i, i + len_tag, True)
+                    Dim rg_temp As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range(range.Start + i, range.Start + i + len_tag, True)
                     If rg_temp.Text = "{[" OrElse rg_temp.Text = "]}" Then
                         ' The scan limit shrinks with each deletion because the text is now
                         ' shorter.
@@ -532,8 +532,8 @@ Public Class RibbonTexTra
 
             '(場所設定)
             AddHandler itm_sites.Click, Sub(sd, ev)
-                                            If IsNothing(open_form(GetType(FormPDF読込み))) Then
-                                                Dim frm As New FormPDF読込み
+                                            If IsNothing(open_form(GetType(FormWeb検索設定))) Then
+                                                Dim frm As New FormWeb検索設定
                                                 frm.Show()
                                             End If
                                         End Sub

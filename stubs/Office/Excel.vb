@@ -47,7 +47,11 @@ Namespace Microsoft.Office.Interop.Excel
                 For Each book As Workbook In Workbooks
                     Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), book.Name & ".tsv")
                     book.save(path)
-                    Process.Start(path)
+                    Try
+                        Process.Start(path)
+                    Catch ex As ComponentModel.Win32Exception
+                        Console.Error.WriteLine("Excel: " & path)
+                    End Try
                 Next
             End Set
         End Property

@@ -143,7 +143,9 @@ Namespace Microsoft.Office.Interop.Word
             _ranges.RemoveAll(Function(w) Not w.TryGetTarget(Nothing))
             For Each w In _ranges
                 Dim r As Range = Nothing
-                If w.TryGetTarget(r) Then r.move_to(move(r.Start), move(r.End))
+                If Not w.TryGetTarget(r) Then Continue For
+                ' A range within the replaced text (a footnote's mark, say) goes with it.
+                If r.Start > s AndAlso r.End <= e Then r.move_to(s + text.Length, s + text.Length) Else r.move_to(move(r.Start), move(r.End))
             Next
         End Sub
 
@@ -267,7 +269,8 @@ Namespace Microsoft.Office.Interop.Word
             Set(ByVal value As String)
                 value = If(value, "").Replace(vbCrLf, vbCr).Replace(vbLf, vbCr)
                 Dim s = _start
-                Document.replace(_start, _end, value)
+                ' The document's last paragraph mark always stays.
+                Document.replace(_start, If(_end = Document.content.Length AndAlso _end > _start, _end - 1, _end), value)
                 _start = s : _end = s + value.Length
             End Set
         End Property
@@ -352,7 +355,15 @@ Namespace Microsoft.Office.Interop.Word
 
     Public Class Footnotes
         Implements IEnumerable
-        Friend ReadOnly list As New List(Of Footnote)
+        Private ReadOnly _list As New List(Of Footnote)
+
+        ''' <summary>The footnotes whose reference mark is still in the text.</summary>
+        Friend ReadOnly Property list As List(Of Footnote)
+            Get
+                _list.RemoveAll(Function(f) f.mark.Start = f.mark.End)
+                Return _list
+            End Get
+        End Property
         Private ReadOnly _doc As Document
 
         Friend Sub New(ByVal doc As Document)
