@@ -89,7 +89,7 @@ Module ModuleHelp
   ''' </summary>
   Public Function get_help_item_name(key As String) As String
     Dim path_dir_help As String = MANUAL_FOLDER
-    If String.IsNullOrWhiteSpace(get_url(key, path_dir_help)) Then
+    If String.IsNullOrWhiteSpace(get_url(key, path_dir_help & "help_map.txt")) Then
       Return Nothing
     End If
 
