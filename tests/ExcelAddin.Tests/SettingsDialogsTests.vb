@@ -42,7 +42,7 @@ Public Class SettingsDialogsTests
         Dim f = shown(New FormAPI設定)
         f.Button出力設定.PerformClick()
         f.Close()
-        Dim exported = IO.File.ReadAllText("APISettings.ini")
+        Dim exported = IO.File.ReadAllText(Dialogs.saved("APISettings.ini"))
         Assert.Contains("Param1", exported)
         Assert.DoesNotContain("secret-0001", exported)
         Dim ini = PATH_EXE & "api.ini"

@@ -104,10 +104,7 @@ Public Class RibbonJobsTests
         menu("翻訳_選択中のスライド")
         TexTra_PP.My.Settings.ページ番号を入れる = True
         menu("output_対訳", TexTra_PP.ModulePP.get_list_text_info(), 出力対象.両方)
-        ' The save dialog writes the default name into the folder it last showed.
-        Dim name = IO.Path.GetFileNameWithoutExtension(prt.Name) & ".tsv"
-        Dim found = {Environment.CurrentDirectory, IO.Path.GetFullPath("../../../.."), Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)}.
-            SelectMany(Function(d) IO.Directory.GetFiles(d, name, IO.SearchOption.AllDirectories)).First
+        Dim found = Dialogs.saved(IO.Path.GetFileNameWithoutExtension(prt.Name) & ".tsv")
         Dim text = IO.File.ReadAllText(found).TrimStart(ChrW(&HFEFF))
         Assert.StartsWith("1" & vbTab & "これは辞書です。", text)
         Assert.Contains(vbTab & "this is dictionary.", text)

@@ -21,6 +21,14 @@ Public Module Dialogs
         If _timer Is Nothing Then _timer = New Threading.Timer(AddressOf answer, Nothing, 300, 300)
     End Sub
 
+    ''' <summary>Where a save dialog answered with OK wrote the file: the folder Mono's file dialog
+    ''' recorded as shown last in an earlier run, else the working folder.</summary>
+    Public Function saved(ByVal name As String) As String
+        Dim config = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".mono", "mwf_config")
+        Dim folder = If(IO.File.Exists(config), XDocument.Load(config).Descendants("value").First(Function(v) v.@name = "LastFolder").Value, Environment.CurrentDirectory)
+        Return IO.Path.Combine(folder, name)
+    End Function
+
     Private Sub answer(ByVal state As Object)
         Dim forms As List(Of Form)
         Try
