@@ -1,0 +1,47 @@
+Imports Xunit
+
+Public Class PdfTests
+
+    ''' <summary>A PDF of pages of one-line paragraphs (Helvetica 12 pt), each paragraph set apart.</summary>
+    Private Shared Function make_pdf(ByVal pages As String()()) As String
+        Dim objects As New List(Of String) From {"<< /Type /Catalog /Pages 2 0 R >>", "", "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica >>"}
+        Dim kids As New List(Of String)
+        For Each page In pages
+            Dim content = String.Concat(page.Select(Function(p, i) "BT /F1 12 Tf 72 " & (720 - i * 40) & " Td (" & p & ") Tj ET" & vbLf))
+            objects.Add("<< /Length " & content.Length & " >>" & vbLf & "stream" & vbLf & content & "endstream")
+            objects.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Resources << /Font << /F1 3 0 R >> >> /Contents " & objects.Count & " 0 R >>")
+            kids.Add(objects.Count & " 0 R")
+        Next
+        objects(1) = "<< /Type /Pages /Kids [" & String.Join(" ", kids) & "] /Count " & pages.Length & " >>"
+        Dim sb As New Text.StringBuilder("%PDF-1.4" & vbLf)
+        Dim offsets As New List(Of Integer)
+        For i As Integer = 0 To objects.Count - 1
+            offsets.Add(sb.Length)
+            sb.Append((i + 1) & " 0 obj" & vbLf & objects(i) & vbLf & "endobj" & vbLf)
+        Next
+        Dim xref = sb.Length
+        sb.Append("xref" & vbLf & "0 " & (objects.Count + 1) & vbLf & "0000000000 65535 f " & vbLf)
+        offsets.ForEach(Sub(o) sb.Append(o.ToString("0000000000") & " 00000 n " & vbLf))
+        sb.Append("trailer << /Size " & (objects.Count + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & xref & vbLf & "%%EOF" & vbLf)
+        Dim path = IO.Path.GetTempFileName() & ".pdf"
+        IO.File.WriteAllText(path, sb.ToString, Text.Encoding.ASCII)
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub PDFの段落をページごとに読み取る()
+        Dialogs.watch()
+        Dim root = Environment.CurrentDirectory
+        Do Until IO.File.Exists(IO.Path.Combine(root, "AddIns.sln"))
+            root = IO.Path.GetDirectoryName(root)
+        Loop
+        Environment.SetEnvironmentVariable("ComSpec", IO.Path.Combine(root, "stubs", "bin", "cmd"))
+        Dim pdf = make_pdf({New String() {"First paragraph.", "Second paragraph."}, New String() {"Third paragraph.", "Fourth paragraph."}})
+        Dim form As New TexTraWord.FormPDF読込み
+        Dim pages = CType(form.GetType.GetMethod("load_pdf_file", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {pdf}), IEnumerable).Cast(Of Object).ToList
+        Assert.Equal(2, pages.Count)
+        Dim paragraphs = pages.Select(Function(p) String.Join("|", CType(p.list_paragraph_info, IEnumerable).Cast(Of Object).Select(Function(x) CStr(x.text)))).ToArray
+        Assert.Equal({"First paragraph.|Second paragraph.", "Third paragraph.|Fourth paragraph."}, paragraphs)
+    End Sub
+
+End Class
