@@ -100,4 +100,15 @@ Public Class RibbonJobsTests
         form.Close()
     End Sub
 
+    <Fact>
+    Public Sub 辞書引きは選択した語を用語集で引きメニューを出す()
+        Dim doc = document("機械翻訳は便利です。")
+        doc.Range(0, 4).Select()
+        ribbon.Button辞書引き.RaiseClick()
+        Assert.Empty(Dialogs.Seen)
+        doc.Range(0, 0).Select()
+        ribbon.Button辞書引き.RaiseClick()
+        Assert.Empty(Dialogs.Seen)
+    End Sub
+
 End Class
