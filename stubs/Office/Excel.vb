@@ -103,8 +103,7 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbooks
-        Implements IEnumerable
-        Private ReadOnly _books As New List(Of Workbook)
+        Inherits Global.Microsoft.Office.StandIn.Items(Of Workbook)
         Private ReadOnly _app As Application
 
         Friend Sub New(ByVal app As Application)
@@ -113,13 +112,13 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>A new workbook of one sheet, or a copy of the template file's.</summary>
         Public Function Add(Optional ByVal Template As Object = Nothing) As Workbook
-            Dim book As New Workbook(_app, "Book" & (_books.Count + 1))
+            Dim book As New Workbook(_app, "Book" & (list.Count + 1))
             If Template Is Nothing Then
                 book.Sheets.Add()
             Else
                 book.load(Template)
             End If
-            _books.Add(book)
+            list.Add(book)
             Return book
         End Function
 
@@ -130,29 +129,13 @@ Namespace Microsoft.Office.Interop.Excel
             Return book
         End Function
 
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Workbook
-            Get
-                Return _books(index - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _books.Count
-            End Get
-        End Property
-
         Public Sub Close()
-            _books.Clear()
+            list.Clear()
         End Sub
 
         Friend Sub remove(ByVal book As Workbook)
-            _books.Remove(book)
+            list.Remove(book)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _books.ToList.GetEnumerator
-        End Function
     End Class
 
     Public Class Workbook
@@ -227,24 +210,17 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Sheets
-        Implements IEnumerable
-        Friend ReadOnly list As New List(Of Worksheet)
+        Inherits Global.Microsoft.Office.StandIn.Items(Of Worksheet)
         Private ReadOnly _book As Workbook
 
         Friend Sub New(ByVal book As Workbook)
             _book = book
         End Sub
 
-        Default Public ReadOnly Property Item(ByVal index As Object) As Worksheet
+        Default Public Shadows ReadOnly Property Item(ByVal index As Object) As Worksheet
             Get
                 If TypeOf index Is String Then Return list.First(Function(s) s.Name = index)
                 Return list(CInt(index) - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
             End Get
         End Property
 
@@ -264,10 +240,6 @@ Namespace Microsoft.Office.Interop.Excel
                 list.Add(sheet)
             End If
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.ToList.GetEnumerator
-        End Function
     End Class
 
     Public Class Worksheet

@@ -31,8 +31,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Presentations
-        Implements IEnumerable
-        Private ReadOnly _list As New List(Of Presentation)
+        Inherits Global.Microsoft.Office.StandIn.Items(Of Presentation)
         Private ReadOnly _app As Application
 
         Friend Sub New(ByVal app As Application)
@@ -40,8 +39,8 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Sub
 
         Public Function Add(Optional ByVal WithWindow As MsoTriState = MsoTriState.msoTrue) As Presentation
-            Dim prt As New Presentation(_app) With {.Name = "Presentation" & (_list.Count + 1)}
-            _list.Add(prt)
+            Dim prt As New Presentation(_app) With {.Name = "Presentation" & (list.Count + 1)}
+            list.Add(prt)
             Return prt
         End Function
 
@@ -49,22 +48,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Dim prt = Add()
             prt.load(FileName)
             Return prt
-        End Function
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Presentation
-            Get
-                Return _list(index - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator
         End Function
     End Class
 
@@ -162,8 +145,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Slides
-        Implements IEnumerable
-        Friend ReadOnly list As New List(Of Slide)
+        Inherits Global.Microsoft.Office.StandIn.Items(Of Slide)
         Private ReadOnly _prt As Presentation
         Private Shared _next_id As Integer = 256
 
@@ -184,47 +166,13 @@ Namespace Microsoft.Office.Interop.PowerPoint
             _prt.Application.clipboard.copy_to(sld)
             Return New SlideRange({sld}.ToList)
         End Function
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Slide
-            Get
-                Return list(index - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.ToList.GetEnumerator
-        End Function
     End Class
 
     Public Class SlideRange
-        Implements IEnumerable
-        Friend ReadOnly list As List(Of Slide)
-
+        Inherits Global.Microsoft.Office.StandIn.Items(Of Slide)
         Public Sub New(ByVal slides As List(Of Slide))
-            list = slides
+            list.AddRange(slides)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Slide
-            Get
-                Return list(index - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.GetEnumerator
-        End Function
     End Class
 
     Public Class Slide

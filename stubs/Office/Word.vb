@@ -69,8 +69,7 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Documents
-        Implements IEnumerable
-        Private ReadOnly _list As New List(Of Document)
+        Inherits Global.Microsoft.Office.StandIn.Items(Of Document)
         Private ReadOnly _app As Application
 
         Friend Sub New(ByVal app As Application)
@@ -79,8 +78,8 @@ Namespace Microsoft.Office.Interop.Word
 
         ''' <summary>A new empty document, which becomes the active one.</summary>
         Public Function Add() As Document
-            Dim doc As New Document(_app) With {.Name = "Document" & (_list.Count + 1)}
-            _list.Add(doc)
+            Dim doc As New Document(_app) With {.Name = "Document" & (list.Count + 1)}
+            list.Add(doc)
             doc.Range(0, 0).Select()
             Return doc
         End Function
@@ -90,22 +89,6 @@ Namespace Microsoft.Office.Interop.Word
             doc.load(FileName)
             doc.Range(0, 0).Select()
             Return doc
-        End Function
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Document
-            Get
-                Return _list(index - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator
         End Function
     End Class
 
