@@ -80,7 +80,7 @@ Public Module AddinHost
         End Using
     End Sub
 
-    Private Function repository_root() As String
+    Public Function repository_root() As String
         Dim dir = AppDomain.CurrentDomain.BaseDirectory
         Do Until IO.File.Exists(IO.Path.Combine(dir, "AddIns.sln"))
             dir = IO.Path.GetDirectoryName(dir.TrimEnd(IO.Path.DirectorySeparatorChar))

@@ -19,10 +19,7 @@ Public Module ServerStandIn
     End Sub
 
     Private Function start() As Process
-        Dim root = AppDomain.CurrentDomain.BaseDirectory
-        Do Until IO.File.Exists(IO.Path.Combine(root, "AddIns.sln"))
-            root = IO.Path.GetDirectoryName(root.TrimEnd("/"c))
-        Loop
+        Dim root = Host.AddinHost.repository_root()
         Dim data = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
         IO.Directory.CreateDirectory(data)
         For Each f In IO.Directory.GetFiles(IO.Path.Combine(root, "stubs", "Server", "data"), "*.tsv")

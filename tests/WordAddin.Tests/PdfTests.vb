@@ -31,11 +31,7 @@ Public Class PdfTests
     <Fact>
     Public Sub PDFの段落をページごとに読み取る()
         Dialogs.watch()
-        Dim root = Environment.CurrentDirectory
-        Do Until IO.File.Exists(IO.Path.Combine(root, "AddIns.sln"))
-            root = IO.Path.GetDirectoryName(root)
-        Loop
-        Environment.SetEnvironmentVariable("ComSpec", IO.Path.Combine(root, "stubs", "bin", "cmd"))
+        Environment.SetEnvironmentVariable("ComSpec", IO.Path.Combine(Host.AddinHost.repository_root(), "stubs", "bin", "cmd"))
         Dim pdf = make_pdf({New String() {"First paragraph.", "Second paragraph."}, New String() {"Third paragraph.", "Fourth paragraph."}})
         Dim form As New TexTraWord.FormPDF読込み
         Dim pages = CType(form.GetType.GetMethod("load_pdf_file", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {pdf}), IEnumerable).Cast(Of Object).ToList
