@@ -21,12 +21,12 @@ Public Module Dialogs
         If _timer Is Nothing Then _timer = New Threading.Timer(AddressOf answer, Nothing, 300, 300)
     End Sub
 
-    ''' <summary>Where a save dialog answered with OK wrote the file: the folder Mono's file dialog
-    ''' recorded as shown last in an earlier run, else the working folder.</summary>
+    ''' <summary>The folder of this run where file dialogs answered with OK save and open.</summary>
+    Public ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+
+    ''' <summary>Where a file dialog answered with OK takes the file of this name.</summary>
     Public Function saved(ByVal name As String) As String
-        Dim config = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".mono", "mwf_config")
-        Dim folder = If(IO.File.Exists(config), XDocument.Load(config).Descendants("value").First(Function(v) v.@name = "LastFolder").Value, Environment.CurrentDirectory)
-        Return IO.Path.Combine(folder, name)
+        Return IO.Path.Combine(Folder, name)
     End Function
 
     Private Sub answer(ByVal state As Object)
@@ -49,9 +49,11 @@ Public Module Dialogs
             Dim field = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Seen.Add(If(field Is Nothing, f.Text, CStr(field.GetValue(f))))
             Dim result = If(Answers.Count > 0, Answers.Dequeue, DialogResult.OK)
-            ' OK is its accept button's click, which a file dialog needs to take its file name.
-            ' Answered on the dialog's own thread.
+            ' OK is its accept button's click, which a file dialog needs to take its file name,
+            ' typed as a full path in Folder. Answered on the dialog's own thread.
             f.BeginInvoke(New MethodInvoker(Sub()
+                                                Dim file_name = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+                                                If file_name IsNot Nothing Then file_name.Text = saved(IO.Path.GetFileName(file_name.Text))
                                                 If result = DialogResult.OK AndAlso f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.DialogResult = result
                                             End Sub))
         Next
