@@ -63,8 +63,7 @@ Partial Public Class RibbonTexTra
 
     Private Sub ChangeLangPair()
         For Each btn In {btn_lang_changeEn_Ja, btn_lang_changeJa_Ch}
-            Dim shown As String = "→"
-            _arrows_shown.TryGetValue(btn, shown)
+            Dim shown As String = If(_arrows_shown.ContainsKey(btn), _arrows_shown(btn), "→")
             If shown = btn.Label Then Continue For
             _arrows_shown(btn) = btn.Label
             Dim pair = If(btn Is btn_lang_changeEn_Ja, {Language.en, Language.ja}, {Language.ja, Language.cn})

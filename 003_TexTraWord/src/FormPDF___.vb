@@ -732,10 +732,10 @@ Public Class FormPDF読込み
         Dim line_rect_2 As RectangleDbl = l_info2.rect
         Dim font_size As Double = l_info1.font_size
 
-        ' The spacing factor comes from My.Settings.PDF_行間, not from Numeric行間 directly. For
+        ' The spacing factor is the one shown in Numeric行間 (stored only after the output). For
         ' example, a line with top 100 and height 12 and a factor of 1.5 accepts a next line whose
         ' top is from 100 to 118.
-        Dim caret_1 = line_rect_1.top + line_rect_1.height * My.Settings.PDF_行間
+        Dim caret_1 = line_rect_1.top + line_rect_1.height * Numeric行間.Value
         If Not line_rect_1.top <= line_rect_2.top OrElse Not line_rect_2.top <= caret_1 Then
             Return -1
         End If

@@ -357,7 +357,7 @@ PASS_目次内:
         If is_empty(list_api_res) Then Return False
         Dim ati As AutoTransInfo = list_api_res(0).value
         tri.text_trs = ati.text_translated
-        txt_org2 = ati.text_source
+        txt_org2 = tri.text_org
         txt_trs2 = do_翻訳補正_翻訳後(tri)
         Return True
     End Function

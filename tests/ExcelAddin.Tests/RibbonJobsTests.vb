@@ -106,6 +106,15 @@ Public Class RibbonJobsTests
     End Sub
 
     <Fact>
+    Public Sub 読み込んだばかりのリボンの矢印は示す向きの組を選ぶ()
+        sheet_with()
+        Dim fresh As New TexTraExcel.RibbonTexTra
+        fresh.RaiseLoad()
+        fresh.btn_lang_changeEn_Ja.RaiseClick()
+        Assert.Equal({Language.ja, Language.en}, {TexTraExcel.My.Settings.lang_org, TexTraExcel.My.Settings.lang_trans}.Cast(Of Language).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub リボンを閉じると設定をバックアップする()
         Dim folder = IO.Path.GetDirectoryName(TexTraExcel.ModuleConstants.APP_DATA_FOLDER) & "\backup_settings\"
         Dim before = If(IO.Directory.Exists(folder), IO.Directory.GetFiles(folder, "*.xml").Length, 0)

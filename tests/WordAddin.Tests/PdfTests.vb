@@ -2,12 +2,12 @@ Imports Xunit
 
 Public Class PdfTests
 
-    ''' <summary>A PDF of pages of one-line paragraphs (Helvetica 12 pt), each paragraph set apart.</summary>
-    Private Shared Function make_pdf(ByVal pages As String()()) As String
+    ''' <summary>A PDF of pages of one-line paragraphs (Helvetica 12 pt), set apart by the leading.</summary>
+    Private Shared Function make_pdf(ByVal pages As String()(), Optional ByVal leading As Integer = 40) As String
         Dim objects As New List(Of String) From {"<< /Type /Catalog /Pages 2 0 R >>", "", "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica >>"}
         Dim kids As New List(Of String)
         For Each page In pages
-            Dim content = String.Concat(page.Select(Function(p, i) "BT /F1 12 Tf 72 " & (720 - i * 40) & " Td (" & p & ") Tj ET" & vbLf))
+            Dim content = String.Concat(page.Select(Function(p, i) "BT /F1 12 Tf 72 " & (720 - i * leading) & " Td (" & p & ") Tj ET" & vbLf))
             objects.Add("<< /Length " & content.Length & " >>" & vbLf & "stream" & vbLf & content & "endstream")
             objects.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Resources << /Font << /F1 3 0 R >> >> /Contents " & objects.Count & " 0 R >>")
             kids.Add(objects.Count & " 0 R")
@@ -28,16 +28,22 @@ Public Class PdfTests
         Return path
     End Function
 
+    Private Shared Function paragraphs_of(ByVal form As TexTraWord.FormPDF読込み, ByVal pdf As String) As String()
+        Dim pages = CType(form.GetType.GetMethod("load_pdf_file", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {pdf}), IEnumerable).Cast(Of Object).ToList
+        Return pages.Select(Function(p) String.Join("|", CType(p.list_paragraph_info, IEnumerable).Cast(Of Object).Select(Function(x) CStr(x.text)))).ToArray
+    End Function
+
     <Fact>
     Public Sub PDFの段落をページごとに読み取る()
         Dialogs.watch()
         Environment.SetEnvironmentVariable("ComSpec", IO.Path.Combine(Host.AddinHost.repository_root(), "stubs", "bin", "cmd"))
         Dim pdf = make_pdf({New String() {"First paragraph.", "Second paragraph."}, New String() {"Third paragraph.", "Fourth paragraph."}})
         Dim form As New TexTraWord.FormPDF読込み
-        Dim pages = CType(form.GetType.GetMethod("load_pdf_file", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {pdf}), IEnumerable).Cast(Of Object).ToList
-        Assert.Equal(2, pages.Count)
-        Dim paragraphs = pages.Select(Function(p) String.Join("|", CType(p.list_paragraph_info, IEnumerable).Cast(Of Object).Select(Function(x) CStr(x.text)))).ToArray
-        Assert.Equal({"First paragraph.|Second paragraph.", "Third paragraph.|Fourth paragraph."}, paragraphs)
+        Assert.Equal({"First paragraph.|Second paragraph.", "Third paragraph.|Fourth paragraph."}, paragraphs_of(form, pdf))
+        ' Lines 20 pt apart make one paragraph under the 行間 the dialog shows, not the stored one.
+        TexTraWord.My.Settings.PDF_行間 = 1
+        form.Numeric行間.Value = 3
+        Assert.Equal({"First lineSecond line"}, paragraphs_of(form, make_pdf({New String() {"First line", "Second line"}}, 20)))
     End Sub
 
 End Class

@@ -37,22 +37,22 @@ Public Class RibbonJobsTests
 
     <Fact>
     Public Sub 設定により原文か訳文をコメントに出し訳文を書き出せる()
-        Dim doc = document("これは辞書です。", "文です。")
+        Dim doc = document("これは{[ABC-100]}です。", "文です。")
         TexTraWord.My.Settings.原文をコメントに出力 = True
-        doc.Range(0, 8).Select()
+        doc.Range(0, 17).Select()
         TexTraWord.ModuleWordDoc.翻訳(0)
         TexTraWord.My.Settings.原文をコメントに出力 = False
         TexTraWord.My.Settings.翻訳_コメントに訳文 = True
         Dim at = doc.Range.Text.IndexOf("文です")
         doc.Range(at, at + 4).Select()
         TexTraWord.ModuleWordDoc.翻訳(0)
-        Assert.Equal("this is dictionary." & vbCr & "文です。" & vbCr, doc.Range.Text)
+        Assert.Equal("this is ABC-100." & vbCr & "文です。" & vbCr, doc.Range.Text)
         Dim comments = doc.Comments.Cast(Of Word.Comment).Select(Function(c) c.Author & ":" & c.Range.Text).ToArray
-        Assert.Equal({TexTraWord.ModuleConstants.APP_NAME & " Original:これは辞書です。", TexTraWord.ModuleConstants.APP_NAME & " Translation:sentence."}, comments)
+        Assert.Equal({TexTraWord.ModuleConstants.APP_NAME & " Original:これは{[ABC-100]}です。", TexTraWord.ModuleConstants.APP_NAME & " Translation:sentence."}, comments)
         Dim pairs = TexTraWord.ModuleWordDoc.get_list_text_info()
-        Assert.Equal({"これは辞書です。|this is dictionary.", "文です。|sentence."}, pairs.Select(Function(p) p.text_org & "|" & p.text_trans).ToArray)
+        Assert.Equal({"これは{[ABC-100]}です。|this is ABC-100.", "文です。|sentence."}, pairs.Select(Function(p) p.text_org & "|" & p.text_trans).ToArray)
         TexTraWord.ModuleWordDoc.output_対訳(pairs, 出力対象.訳文)
-        Assert.Equal("this is dictionary." & vbCr & "sentence." & vbCr & vbCr, app.ActiveDocument.Range.Text)
+        Assert.Equal("this is ABC-100." & vbCr & "sentence." & vbCr & vbCr, app.ActiveDocument.Range.Text)
     End Sub
 
     <Fact>
