@@ -209,7 +209,7 @@ Public Class FormProperty
     Friend Sub select_property_panel(ByVal list_target As List(Of パネル))
 
         With Me.TabControlProperty
-            For Each tp In .TabPages
+            For Each tp In .TabPages.Cast(Of TabPage).ToArray
                 .TabPages.Remove(tp)
             Next
 
@@ -634,6 +634,17 @@ Public Class FormProperty
 
     Private Sub ButtonInitAutoTrans_Click(sender As Object, e As EventArgs) Handles ButtonInitAutoTrans.Click
         Call Me.set_auto_trans(True)
+    End Sub
+
+    ''' <summary>
+    ''' Mono's combo cells show their value itself, not the text of its item: the language
+    ''' columns show the language names.
+    ''' </summary>
+    Private Sub DataGridView機械翻訳_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DataGridView機械翻訳.CellFormatting
+        Dim combo = TryCast(Me.DataGridView機械翻訳.Columns(e.ColumnIndex), DataGridViewComboBoxColumn)
+        If IsNothing(combo) OrElse IsNothing(e.Value) Then Return
+        Dim item = CType(combo.DataSource, List(Of ModuleBean.ComboItem)).Find(Function(i) i.id.Equals(e.Value))
+        If Not IsNothing(item) Then e.Value = item.text
     End Sub
 
 End Class

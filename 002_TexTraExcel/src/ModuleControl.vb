@@ -66,6 +66,8 @@ Public Module ModuleControl
     Public Sub set_check_data_grid_view(ByVal grid As DataGridView)
         '' チェックボックスイベントを設定
         AddHandler grid.CellClick, AddressOf check_all_check_cell
+        ' Mono raises no CellClick for a header click, only ColumnHeaderMouseClick.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler grid.ColumnHeaderMouseClick, Sub(s, e) check_all_check_cell(s, New DataGridViewCellEventArgs(e.ColumnIndex, -1))
         '　コンボボックス編集イベントを設定
         AddHandler grid.KeyDown, AddressOf keydown_on_combo
         ' Call this once per grid. Each call adds the handlers again, and with two
@@ -148,7 +150,13 @@ Public Module ModuleControl
                     ' Any value that does not parse as Boolean, including Nothing, is treated as
                     ' unchecked, so the click sets it to True.
                     Boolean.TryParse(lan_cell.Value, not_chk)
-                    lan_cell.Value = Not not_chk
+                    ' Set once the grid has handled the click and ended its edit: Mono toggles a
+                    ' clicked check box itself after CellClick and stores the edited value when the
+                    ' edit ends, either of which would undo a value set here at once.
+                    grid.BeginInvoke(Sub()
+                                         grid.EndEdit()
+                                         lan_cell.Value = Not not_chk
+                                     End Sub)
                 End If
             End If
         End If

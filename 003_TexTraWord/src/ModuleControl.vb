@@ -26,6 +26,8 @@ Module ModuleControl
     Sub set_check_data_grid_view(grid As DataGridView)
         ' Both this handler and open_combo_in_grid run on every cell click.
         AddHandler grid.CellClick, AddressOf check_all_check_cell
+        ' Mono raises no CellClick for a header click, only ColumnHeaderMouseClick.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler grid.ColumnHeaderMouseClick, Sub(s, e) check_all_check_cell(s, New DataGridViewCellEventArgs(e.ColumnIndex, -1))
         'F2 press on combocell to open dropdown
         AddHandler grid.KeyDown, AddressOf keydown_on_combo
         AddHandler grid.KeyUp, AddressOf keyup_on_combo
@@ -91,7 +93,15 @@ Module ModuleControl
                             ' When Value is Nothing or not a boolean, val stays False, so the
                             ' click checks the cell.
                             Boolean.TryParse(.Value, val)
-                            .Value = Not val
+                            ' Set once the grid has handled the click and ended its edit: Mono
+                            ' toggles a clicked check box itself after CellClick and stores the
+                            ' edited value when the edit ends, which would undo a value set here.
+                            Dim grid As DataGridView = sender
+                            Dim cell As DataGridViewCell = grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
+                            grid.BeginInvoke(Sub()
+                                                 grid.EndEdit()
+                                                 cell.Value = Not val
+                                             End Sub)
                         End If
                     End With
                 End If

@@ -90,6 +90,51 @@ Public Class SettingsDialogsTests
         f.Close()
     End Sub
 
+    ''' <summary>A left click at the middle of the rectangle, as the grid gets it from the mouse.</summary>
+    Private Shared Sub click(ByVal grid As DataGridView, ByVal rect As Drawing.Rectangle)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2, 0)
+        For Each name In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
+            GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {args})
+        Next
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub 使用のチェックは一行ずつと見出しで全部を切り替え保存される()
+        ServerStandIn.use()
+        TexTraExcel.My.Settings.lang_org = Language.ja
+        TexTraExcel.My.Settings.lang_trans = Language.en
+        Dialogs.watch()
+        Dim f = shown(New FormProperty)
+        For Each page In {f.TabPage用語集, f.TabPage翻訳メモリ検索}
+            f.TabControlProperty.SelectedTab = page
+            Application.DoEvents()
+        Next
+        click(f.DataGridView用語集, f.DataGridView用語集.GetCellDisplayRectangle(0, 0, False))
+        click(f.DataGridView翻訳メモリ, f.DataGridView翻訳メモリ.GetCellDisplayRectangle(0, -1, False))
+        ' The edits end as the focus leaves the grids for 保存.
+        f.DataGridView用語集.EndEdit()
+        f.DataGridView翻訳メモリ.EndEdit()
+        f.ButtonSave.PerformClick()
+        Assert.Equal({"1001"}, ModuleText.get_tsv_unescaped(TexTraExcel.My.Settings.dic_word_dont_use).Select(Function(l) l(2)).ToArray)
+        Assert.Equal({"2001", "2009"}, ModuleText.get_tsv_unescaped(TexTraExcel.My.Settings.dic_taiyaku_dont_use).Select(Function(l) l(2)).OrderBy(Function(id) id).ToArray)
+        Dim again = shown(New FormProperty)
+        Assert.False(CBool(again.DataGridView用語集.Rows(0).Cells(0).Value))
+        again.Close()
+    End Sub
+
+    <Fact>
+    Public Sub 設定画面は頼まれたタブで開き機械翻訳の言語を名前で示す()
+        ServerStandIn.use()
+        Dialogs.watch()
+        CType(Started.Loaded.Ribbon, TexTraExcel.RibbonTexTra).btnTerm.RaiseClick()
+        Dim f = Application.OpenForms.OfType(Of FormProperty).Last
+        Assert.Equal({"TabPage言語", "TabPage用語集", "TabPage翻訳メモリ検索", "TabPage機械翻訳", "TabPageバックアップ"}, f.TabControlProperty.TabPages.Cast(Of TabPage).Select(Function(p) p.Name).ToArray)
+        Assert.Same(f.TabPage用語集, f.TabControlProperty.SelectedTab)
+        Assert.Equal(get_言語名(Language.ja), f.DataGridView機械翻訳.Rows(0).Cells("原言語").FormattedValue)
+        f.Close()
+    End Sub
+
     <Fact>
     Public Sub 設定のバックアップから復元する()
         Dim file = IO.Path.GetTempFileName()
