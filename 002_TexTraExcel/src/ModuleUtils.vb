@@ -238,3 +238,19 @@ Module ModuleUtils
 #End Region
 
 End Module
+
+''' <summary>
+''' Process whose Start(target) opens a URL or a document: by shell execution on Windows, and
+''' under Mono, whose shell execution reaches no opener, through the desktop's opener xdg-open
+''' found on PATH, with the target as one argument.
+''' </summary>
+Friend Class Process
+    Inherits System.Diagnostics.Process
+
+    Public Overloads Shared Function Start(ByVal target As String) As System.Diagnostics.Process
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return System.Diagnostics.Process.Start(target)
+        ' The code's paths separate folders with "\", which names no folder here.
+        If System.IO.File.Exists(target) Then target = target.Replace("\", "/")
+        Return System.Diagnostics.Process.Start(New ProcessStartInfo("xdg-open", """" & target.Replace("\", "\\").Replace("""", "\""") & """") With {.UseShellExecute = False})
+    End Function
+End Class

@@ -80,7 +80,7 @@ Module ModuleHelp
     Using sw As New StreamWriter(path_html)
       sw.Write(dt)
     End Using
-    System.Diagnostics.Process.Start(path_html)
+    Process.Start(path_html)
   End Sub
 
   ''' <summary>
@@ -162,7 +162,7 @@ Module ModuleHelp
     Using sw As New StreamWriter(path_html)
       sw.Write(dt)
     End Using
-    System.Diagnostics.Process.Start(path_html)
+    Process.Start(path_html)
   End Sub
 
   Private Function get_dir_help(Optional ask_update As Boolean = True) As String

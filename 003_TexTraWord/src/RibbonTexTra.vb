@@ -577,7 +577,7 @@ Public Class RibbonTexTra
                                                ' because this is a regular expression.
                                                Dim fullURL As String = System.Text.RegularExpressions.Regex.Replace(srch1.url, "\*\*\*", Uri.EscapeDataString(search_word))
                                                Try
-                                                   System.Diagnostics.Process.Start(fullURL)
+                                                   Process.Start(fullURL)
                                                Catch
                                                    MsgBox(My.Resources.mes_0127)
                                                End Try
@@ -611,8 +611,8 @@ Public Class RibbonTexTra
             itm_qa.ToolTipText = My.Resources.mes_0027
             AddHandler itm_property.Click, Sub(sender1, e1) Call New FormProperty().ShowDialog()
             AddHandler itm_auth.Click, Sub(sender1, e1) open_API設定画面()
-            AddHandler itm_manual.Click, Sub(sender1, e1) System.Diagnostics.Process.Start(CommonInfo.Server_URL)
-            AddHandler itm_qa.Click, Sub(sender1, e1) System.Diagnostics.Process.Start(CommonInfo.Server_URL & "content/qa/")
+            AddHandler itm_manual.Click, Sub(sender1, e1) Process.Start(CommonInfo.Server_URL)
+            AddHandler itm_qa.Click, Sub(sender1, e1) Process.Start(CommonInfo.Server_URL & "content/qa/")
         End With
         menu.Show(show_location)
     End Sub
@@ -799,7 +799,7 @@ Public Class RibbonTexTra
             'A)更新履歴
             Dim itm_log = DirectCast(.Add(My.Resources.mes_0145), ToolStripMenuItem)
             AddHandler itm_property.Click, Sub(sender1, e1) Call New FormPDF読込み().ShowDialog()
-            AddHandler itm_log.Click, Sub(sender1, e1) System.Diagnostics.Process.Start(PATH_EXE & "Update history.txt")
+            AddHandler itm_log.Click, Sub(sender1, e1) Process.Start(PATH_EXE & "Update history.txt")
         End With
         menu.Show(show_location)
     End Sub

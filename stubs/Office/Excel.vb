@@ -36,7 +36,8 @@ Namespace Microsoft.Office.Interop.Excel
 
         Private _visible As Boolean
         ''' <summary>Showing an application that has no window here writes each workbook to a
-        ''' file of the temporary folder and opens it, so the user sees what was made.</summary>
+        ''' file of the temporary folder and opens it with the desktop's opener, so the user sees what
+        ''' was made.</summary>
         Public Property Visible As Boolean
             Get
                 Return _visible
@@ -48,7 +49,7 @@ Namespace Microsoft.Office.Interop.Excel
                     Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), book.Name & ".tsv")
                     book.save(path)
                     Try
-                        Process.Start(path)
+                        Process.Start(New ProcessStartInfo("xdg-open", """" & path & """") With {.UseShellExecute = False})
                     Catch ex As ComponentModel.Win32Exception
                         Console.Error.WriteLine("Excel: " & path)
                     End Try
