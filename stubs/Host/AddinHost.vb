@@ -35,6 +35,8 @@ Public Module AddinHost
 
         Public Sub run(ByVal args As String())
             Application.EnableVisualStyles()
+            ' As Office does, an exception escaping an add-in's handler is shown and the host goes on.
+            AddHandler Application.ThreadException, Sub(s, e) MessageBox.Show(e.Exception.ToString, args(0))
             Dim loaded = start(args(0).ToLower, If(args.Length > 1, IO.Path.GetFullPath(args(1)), Nothing))
             Application.Run(New HostForm(loaded))
         End Sub

@@ -1,6 +1,7 @@
 ' The host stand-in's window: the ribbon's controls as real controls, each forwarding to the
-' ribbon control and reflecting its state back, and a plain view of the document whose selection
-' is the application's selection. The view is refreshed after each ribbon action.
+' ribbon control and reflecting its state back, a choice of the open documents, and a plain view
+' of the active document whose selection is the application's selection. The view is refreshed
+' after each ribbon action, and after each click or key in a menu or a dialog of the add-in.
 Imports Microsoft.Office.Tools.Ribbon
 Imports Excel = Microsoft.Office.Interop.Excel
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
@@ -8,6 +9,7 @@ Imports Word = Microsoft.Office.Interop.Word
 
 Public Class HostForm
     Inherits Form
+    Implements IMessageFilter
 
     Private ReadOnly _loaded As AddinHost.LoadedAddin
     Private ReadOnly _ribbon_panel As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True, .WrapContents = True}
@@ -16,10 +18,12 @@ Public Class HostForm
     Private ReadOnly _sync As New List(Of Action)
     Private _refresh_view As Action
     Private _updating As Boolean
+    Private ReadOnly _documents As New ComboBox With {.Dock = DockStyle.Top, .DropDownStyle = ComboBoxStyle.DropDownList}
+    ''' <summary>Set by a click or key outside this window: the view is refreshed when idle.</summary>
+    Private _acted As Boolean
 
     Public Sub New(ByVal loaded As AddinHost.LoadedAddin)
         _loaded = loaded
-        Text = loaded.Kind & " - " & If(loaded.Document, "(new)")
         ClientSize = New Size(1200, 720)
         Controls.Add(_view)
         Controls.Add(_ribbon_panel)
@@ -42,9 +46,32 @@ Public Class HostForm
             Case "word" : build_word_view()
             Case "powerpoint" : build_powerpoint_view()
         End Select
+        _view.Controls.Add(_documents)
+        AddHandler _documents.SelectedIndexChanged, Sub() If Not _updating Then run(Sub() documents()(_documents.SelectedIndex).Activate())
         after_action()
+        Application.AddMessageFilter(Me)
+        AddHandler Application.Idle, Sub() If _acted Then _acted = False : after_action()
         AddHandler FormClosing, Sub() _loaded.Ribbon.RaiseClose()
     End Sub
+
+    ''' <summary>Notes a click or key in another window (a menu of the ribbon, a dialog).</summary>
+    Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+        Const WM_KEYUP As Integer = &H101, WM_LBUTTONUP As Integer = &H202
+        If m.Msg = WM_KEYUP OrElse m.Msg = WM_LBUTTONUP Then
+            Dim target = Control.FromHandle(m.HWnd)
+            If target Is Nothing OrElse target.FindForm() IsNot Me Then _acted = True
+        End If
+        Return False
+    End Function
+
+    ''' <summary>The application's open documents; the active one is the last.</summary>
+    Private Function documents() As List(Of Object)
+        Select Case _loaded.Kind
+            Case "excel" : Return CType(_loaded.Application, Excel.Application).Workbooks.Cast(Of Object).ToList
+            Case "word" : Return CType(_loaded.Application, Word.Application).Documents.Cast(Of Object).ToList
+            Case Else : Return CType(_loaded.Application, PowerPoint.Application).Presentations.Cast(Of Object).ToList
+        End Select
+    End Function
 
     Private Function make_control(ByVal ctl As RibbonControl) As Control
         If TypeOf ctl Is RibbonButton Then
@@ -110,17 +137,18 @@ Public Class HostForm
         For Each s In _sync
             s()
         Next
+        Dim docs = documents()
+        _documents.Items.Clear()
+        _documents.Items.AddRange(docs.Select(Function(d) CObj(d.Name)).ToArray)
+        _documents.SelectedIndex = docs.Count - 1
+        Dim path As String = docs.Last.FullName
+        Text = _loaded.Kind & " - " & If(String.IsNullOrEmpty(path), docs.Last.Name, path)
         _refresh_view()
         _updating = False
     End Sub
 
     Private Sub save_document()
-        Dim doc As Object
-        Select Case _loaded.Kind
-            Case "excel" : doc = CType(_loaded.Application, Excel.Application).ActiveWorkbook
-            Case "word" : doc = CType(_loaded.Application, Word.Application).ActiveDocument
-            Case Else : doc = CType(_loaded.Application, PowerPoint.Application).ActivePresentation
-        End Select
+        Dim doc As Object = documents().Last
         Dim path As String = doc.FullName
         If String.IsNullOrEmpty(path) Then
             Using sfd As New SaveFileDialog With {.FileName = doc.Name & ".txt"}
@@ -174,6 +202,15 @@ Public Class HostForm
                         grid(c, r).Value = sheet.Cells(r + 1, c + 1).Value
                     Next
                 Next
+                ' The application's selection, as far as the grid shows it.
+                Dim sel = TryCast(app.Selection, Excel.Range)
+                If sel Is Nothing OrElse sel.Worksheet IsNot sheet Then Return
+                Dim shown = app.Intersect(sel, sheet.Range("A1:" & sheet.Cells(grid.RowCount, grid.ColumnCount).Address()))
+                If shown Is Nothing Then Return
+                grid.CurrentCell = grid(shown.Column - 1, shown.Row - 1)
+                For Each cell As Excel.Range In shown
+                    grid(cell.Column - 1, cell.Row - 1).Selected = True
+                Next
             End Sub
     End Sub
 
@@ -217,6 +254,7 @@ Public Class HostForm
             Sub()
                 Dim sb As New Text.StringBuilder
                 For Each sld As PowerPoint.Slide In app.ActiveWindow.Selection.SlideRange
+                    If sld.Parent IsNot app.ActivePresentation Then Continue For
                     sb.AppendLine("--- " & sld.SlideIndex)
                     For Each shp As PowerPoint.Shape In sld.Shapes
                         describe(sb, shp, "")
@@ -239,7 +277,7 @@ Public Class HostForm
                     slides.Items.Add(i & ": " & String.Join(" ", (From s As PowerPoint.Shape In all(i).Shapes Select s.TextFrame.TextRange.Text).ToArray).Replace(vbCr, " "))
                 Next
                 For Each sld As PowerPoint.Slide In app.ActiveWindow.Selection.SlideRange
-                    If sld.SlideIndex > 0 Then slides.SelectedIndices.Add(sld.SlideIndex - 1)
+                    If sld.SlideIndex > 0 AndAlso sld.Parent Is app.ActivePresentation Then slides.SelectedIndices.Add(sld.SlideIndex - 1)
                 Next
                 show_shapes()
             End Sub

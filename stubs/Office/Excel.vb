@@ -162,6 +162,12 @@ Namespace Microsoft.Office.Interop.Excel
             Application.Workbooks.remove(Me)
         End Sub
 
+        ''' <summary>Makes it the active workbook, the last of the list.</summary>
+        Public Sub Activate()
+            Application.Workbooks.list.Remove(Me)
+            Application.Workbooks.list.Add(Me)
+        End Sub
+
         ''' <summary>Reads the plain text form: tab-separated rows; a line "@sheet&lt;TAB&gt;name"
         ''' starts each sheet when there is more than one; \t \n \r \\ escape a cell's text.</summary>
         Public Sub load(ByVal path As String)
@@ -274,7 +280,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public ReadOnly Property Rows As Range
             Get
-                Return Cells
+                Return Cells.Rows
             End Get
         End Property
 

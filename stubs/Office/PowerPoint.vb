@@ -64,6 +64,13 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Slides = New Slides(Me)
         End Sub
 
+        ''' <summary>Makes it the active presentation, the last of the list, its first slide selected.</summary>
+        Public Sub Activate()
+            Application.Presentations.list.Remove(Me)
+            Application.Presentations.list.Add(Me)
+            Application.ActiveWindow.Selection.SlideRange = New SlideRange(Slides.list.Take(1).ToList)
+        End Sub
+
         ''' <summary>Reads the plain text form, a line an item: "slide" starts a slide; "text",
         ''' "shape", "table" and "group"/"end" add shapes; "row" adds a table row; "tag" tags the
         ''' last shape. Fields are TAB-separated, with \n \r \v \t \\ escaped.</summary>

@@ -108,6 +108,13 @@ Namespace Microsoft.Office.Interop.Word
             Application = app
         End Sub
 
+        ''' <summary>Makes it the active document, the last of the list, selected at its start.</summary>
+        Public Sub Activate()
+            Application.Documents.list.Remove(Me)
+            Application.Documents.list.Add(Me)
+            Range(0, 0).Select()
+        End Sub
+
         ''' <summary>The whole document, or the part from Start to End.</summary>
         Public Function Range(Optional ByVal Start As Object = Nothing, Optional ByVal [End] As Object = Nothing) As Range
             Return New Range(Me, If(Start Is Nothing, 0, CInt(Start)), If([End] Is Nothing, content.Length, CInt([End])))

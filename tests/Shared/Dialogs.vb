@@ -24,6 +24,9 @@ Public Module Dialogs
     ''' <summary>The folder of this run where file dialogs answered with OK save and open.</summary>
     Public ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
 
+    ''' <summary>The name typed into a file dialog that shows none.</summary>
+    Public Property FileName As String = ""
+
     ''' <summary>Where a file dialog answered with OK takes the file of this name.</summary>
     Public Function saved(ByVal name As String) As String
         Return IO.Path.Combine(Folder, name)
@@ -53,7 +56,7 @@ Public Module Dialogs
             ' typed as a full path in Folder. Answered on the dialog's own thread.
             f.BeginInvoke(New MethodInvoker(Sub()
                                                 Dim file_name = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-                                                If file_name IsNot Nothing Then file_name.Text = saved(IO.Path.GetFileName(file_name.Text))
+                                                If file_name IsNot Nothing Then file_name.Text = saved(If(file_name.Text = "", FileName, IO.Path.GetFileName(file_name.Text)))
                                                 If result = DialogResult.OK AndAlso f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.DialogResult = result
                                             End Sub))
         Next

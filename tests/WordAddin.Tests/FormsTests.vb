@@ -18,4 +18,19 @@ Public Class FormsTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub 対訳登録はExcelから取り込んだ組を一覧に出す()
+        ServerStandIn.use()
+        Dialogs.watch()
+        IO.File.WriteAllText(Dialogs.saved("pairs.tsv"), "原文" & vbTab & "訳文" & vbLf & "これは辞書です。" & vbTab & "This is a dictionary." & vbLf & "機械翻訳" & vbTab & "machine translation" & vbLf)
+        Dialogs.FileName = "pairs.tsv"
+        Dim f As New TexTraWord.Form登録_対訳
+        f.Show()
+        Application.DoEvents()
+        f.ButtonExcelから取り込む.PerformClick()
+        Dim pairs = f.GridViewTaiyaku.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value & "|" & r.Cells(1).Value).ToArray
+        Assert.Equal({"これは辞書です。|This is a dictionary.", "機械翻訳|machine translation"}, pairs)
+        f.Close()
+    End Sub
+
 End Class
