@@ -505,6 +505,7 @@ Public Class FormProperty
             Dim combo_columns = {.Columns("原言語"), .Columns("訳言語")}
             For Each combo In combo_columns
                 With CType(combo, DataGridViewComboBoxColumn)
+                    If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New ComboBoxValueCell
                     ' Each column gets its own copy of the list.
                     .DataSource = New List(Of ModuleBean.ComboItem)(lang_list)
                     .ValueMember = "id"
@@ -636,15 +637,38 @@ Public Class FormProperty
         Call Me.set_auto_trans(True)
     End Sub
 
-    ''' <summary>
-    ''' Mono's combo cells show their value itself, not the text of its item: the language
-    ''' columns show the language names.
-    ''' </summary>
-    Private Sub DataGridView機械翻訳_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DataGridView機械翻訳.CellFormatting
-        Dim combo = TryCast(Me.DataGridView機械翻訳.Columns(e.ColumnIndex), DataGridViewComboBoxColumn)
-        If IsNothing(combo) OrElse IsNothing(e.Value) Then Return
-        Dim item = CType(combo.DataSource, List(Of ModuleBean.ComboItem)).Find(Function(i) i.id.Equals(e.Value))
-        If Not IsNothing(item) Then e.Value = item.text
+End Class
+
+''' <summary>
+''' Mono's combo cell shows its value itself, opens its list on the first item and keeps the text of
+''' the item chosen (an Integer cell fails to parse it). This one shows the text of the item that
+''' holds the value, opens the list on it and stores the value of the item chosen, as on Windows.
+''' </summary>
+Friend Class ComboBoxValueCell
+    Inherits DataGridViewComboBoxCell
+
+    ''' <summary>The to_member of the list's item whose from_member equals value, or Nothing.</summary>
+    Private Function find(ByVal from_member As String, ByVal value As Object, ByVal to_member As String) As Object
+        For Each item In CType(ListBindingHelper.GetList(Me.DataSource), IEnumerable)
+            Dim properties = ComponentModel.TypeDescriptor.GetProperties(item)
+            If Object.Equals(properties(from_member).GetValue(item), value) Then Return properties(to_member).GetValue(item)
+        Next
+        Return Nothing
+    End Function
+
+    Protected Overrides Function GetFormattedValue(ByVal value As Object, ByVal rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, ByVal valueTypeConverter As ComponentModel.TypeConverter, ByVal formattedValueTypeConverter As ComponentModel.TypeConverter, ByVal context As DataGridViewDataErrorContexts) As Object
+        Return If(Me.find(Me.ValueMember, value, Me.DisplayMember), "")
+    End Function
+
+    Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As ComponentModel.TypeConverter, ByVal valueTypeConverter As ComponentModel.TypeConverter) As Object
+        Return Me.find(Me.DisplayMember, formattedValue, Me.ValueMember)
+    End Function
+
+    Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
+        ' The list binds in a context of its own: a form's first one, made on binding, ends the edit.
+        Me.DataGridView.EditingControl.BindingContext = New BindingContext
+        MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+        Me.DataGridView.EditingControl.Text = initialFormattedValue
     End Sub
 
 End Class

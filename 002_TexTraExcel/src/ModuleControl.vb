@@ -150,13 +150,20 @@ Public Module ModuleControl
                     ' Any value that does not parse as Boolean, including Nothing, is treated as
                     ' unchecked, so the click sets it to True.
                     Boolean.TryParse(lan_cell.Value, not_chk)
-                    ' Set once the grid has handled the click and ended its edit: Mono toggles a
-                    ' clicked check box itself after CellClick and stores the edited value when the
-                    ' edit ends, either of which would undo a value set here at once.
-                    grid.BeginInvoke(Sub()
-                                         grid.EndEdit()
-                                         lan_cell.Value = Not not_chk
-                                     End Sub)
+                    If Type.GetType("Mono.Runtime") Is Nothing Then
+                        lan_cell.Value = Not not_chk
+                    Else
+                        ' Mono raises CellClick as the button goes down, toggles a clicked check box
+                        ' itself as it comes up and stores that when the edit ends: the value is set
+                        ' at the grid's MouseUp, which follows that toggle, once the edit is ended.
+                        Dim set_value As MouseEventHandler = Nothing
+                        set_value = Sub()
+                                        RemoveHandler grid.MouseUp, set_value
+                                        grid.EndEdit()
+                                        lan_cell.Value = Not not_chk
+                                    End Sub
+                        AddHandler grid.MouseUp, set_value
+                    End If
                 End If
             End If
         End If

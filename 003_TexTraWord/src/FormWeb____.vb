@@ -265,6 +265,7 @@ Public Class FormWeb検索設定
         End With
 
         With CType(DataGridSearchSite.Columns("言語"), DataGridViewComboBoxColumn)
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then .CellTemplate = New ComboBoxValueCell
             .DataSource = _dt
             .ValueMember = "value"
             .DisplayMember = "label"

@@ -93,15 +93,23 @@ Module ModuleControl
                             ' When Value is Nothing or not a boolean, val stays False, so the
                             ' click checks the cell.
                             Boolean.TryParse(.Value, val)
-                            ' Set once the grid has handled the click and ended its edit: Mono
-                            ' toggles a clicked check box itself after CellClick and stores the
-                            ' edited value when the edit ends, which would undo a value set here.
-                            Dim grid As DataGridView = sender
-                            Dim cell As DataGridViewCell = grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
-                            grid.BeginInvoke(Sub()
-                                                 grid.EndEdit()
-                                                 cell.Value = Not val
-                                             End Sub)
+                            If Type.GetType("Mono.Runtime") Is Nothing Then
+                                .Value = Not val
+                            Else
+                                ' Mono raises CellClick as the button goes down, toggles a clicked
+                                ' check box itself as it comes up and stores that when the edit
+                                ' ends: the value is set at the grid's MouseUp, which follows that
+                                ' toggle, once the edit is ended.
+                                Dim grid As DataGridView = sender
+                                Dim cell As DataGridViewCell = grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
+                                Dim set_value As MouseEventHandler = Nothing
+                                set_value = Sub()
+                                                RemoveHandler grid.MouseUp, set_value
+                                                grid.EndEdit()
+                                                cell.Value = Not val
+                                            End Sub
+                                AddHandler grid.MouseUp, set_value
+                            End If
                         End If
                     End With
                 End If

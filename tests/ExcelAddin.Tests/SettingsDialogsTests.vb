@@ -90,15 +90,6 @@ Public Class SettingsDialogsTests
         f.Close()
     End Sub
 
-    ''' <summary>A left click at the middle of the rectangle, as the grid gets it from the mouse.</summary>
-    Private Shared Sub click(ByVal grid As DataGridView, ByVal rect As Drawing.Rectangle)
-        Dim args As New MouseEventArgs(MouseButtons.Left, 1, rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2, 0)
-        For Each name In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
-            GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {args})
-        Next
-        Application.DoEvents()
-    End Sub
-
     <Fact>
     Public Sub 使用のチェックは一行ずつと見出しで全部を切り替え保存される()
         ServerStandIn.use()
@@ -110,8 +101,13 @@ Public Class SettingsDialogsTests
             f.TabControlProperty.SelectedTab = page
             Application.DoEvents()
         Next
-        click(f.DataGridView用語集, f.DataGridView用語集.GetCellDisplayRectangle(0, 0, False))
-        click(f.DataGridView翻訳メモリ, f.DataGridView翻訳メモリ.GetCellDisplayRectangle(0, -1, False))
+        ' Each click flips the tick, whether the tick or the row's name was current before.
+        For clicks = 1 To 5
+            Mouse.click(f.DataGridView用語集, f.DataGridView用語集.GetCellDisplayRectangle(0, 0, False))
+            Assert.Equal(clicks Mod 2 = 0, CBool(f.DataGridView用語集.Rows(0).Cells(0).EditedFormattedValue))
+            If clicks = 2 OrElse clicks = 3 Then Mouse.click(f.DataGridView用語集, f.DataGridView用語集.GetCellDisplayRectangle(1, 0, False))
+        Next
+        Mouse.click(f.DataGridView翻訳メモリ, f.DataGridView翻訳メモリ.GetCellDisplayRectangle(0, -1, False))
         ' The edits end as the focus leaves the grids for 保存.
         f.DataGridView用語集.EndEdit()
         f.DataGridView翻訳メモリ.EndEdit()
@@ -133,6 +129,33 @@ Public Class SettingsDialogsTests
         Assert.Same(f.TabPage用語集, f.TabControlProperty.SelectedTab)
         Assert.Equal(get_言語名(Language.ja), f.DataGridView機械翻訳.Rows(0).Cells("原言語").FormattedValue)
         f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub 機械翻訳の言語は一覧で選んだ言語の番号で保存され名前で示される()
+        ServerStandIn.use()
+        Dialogs.watch()
+        Dim before = TexTraExcel.My.Settings.API_自動翻訳
+        Dim f = shown(New FormProperty)
+        f.TabControlProperty.SelectedTab = f.TabPage機械翻訳
+        Application.DoEvents()
+        Dim grid = f.DataGridView機械翻訳
+        Dim name = grid.Rows(0).Cells("名前").Value
+        Mouse.click(grid, grid.GetCellDisplayRectangle(grid.Columns("訳言語").Index, 0, False))
+        Dim combo As ComboBox = grid.EditingControl
+        Assert.Equal(grid.Rows(0).Cells("訳言語").FormattedValue, combo.Text)
+        combo.SelectedIndex = combo.FindStringExact(get_言語名(Language.cn))
+        Mouse.click(grid, grid.GetCellDisplayRectangle(grid.Columns("名前").Index, 1, False))
+        Assert.False(grid.IsCurrentCellInEditMode)
+        f.ButtonSave.PerformClick()
+        Dim saved = ModuleText.get_tsv_unescaped(TexTraExcel.My.Settings.API_自動翻訳).First(Function(l) l(1) = name)
+        Assert.Equal(CInt(Language.cn).ToString, saved(3))
+        Dim again = shown(New FormProperty)
+        Dim shown_row = again.DataGridView機械翻訳.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("名前").Value = name)
+        Assert.Equal(get_言語名(Language.cn), shown_row.Cells("訳言語").FormattedValue)
+        Assert.Equal({TexTraExcel.My.Resources.Resources.mes_0309}, Dialogs.Seen.ToArray)
+        again.Close()
+        TexTraExcel.My.Settings.API_自動翻訳 = before
     End Sub
 
     <Fact>

@@ -1,4 +1,5 @@
 Imports Xunit
+Imports TexTraWord.ModuleConstants
 
 Public Class FormsTests
 
@@ -16,6 +17,28 @@ Public Class FormsTests
             Next
             f.Close()
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Web検索の設定は言語を名前で示し一覧で選んだ言語と使用を保存する()
+        Dialogs.watch()
+        Dim before = TexTraWord.My.Settings.WEB検索設定
+        Dim f As New TexTraWord.FormWeb検索設定
+        f.Show()
+        Application.DoEvents()
+        Dim grid = f.DataGridSearchSite
+        Assert.Equal(get_言語名(Language.ja), grid.Rows(0).Cells("言語").FormattedValue)
+        Mouse.click(grid, grid.GetCellDisplayRectangle(0, 0, False))
+        Mouse.click(grid, grid.GetCellDisplayRectangle(grid.Columns("言語").Index, 0, False))
+        Dim combo As ComboBox = grid.EditingControl
+        combo.SelectedIndex = combo.FindStringExact(get_言語名(Language.en))
+        combo.DroppedDown = False
+        Mouse.click(grid, grid.GetCellDisplayRectangle(1, 2, False))
+        f.ButtonSave.PerformClick()
+        Dim weblio = TexTraWord.ModuleBean.SearchSiteInfo.deserialize(TexTraWord.My.Settings.WEB検索設定)(0)
+        Assert.Equal({"False", "Weblio", "en"}, {weblio.use.ToString, weblio.name, weblio.language.ToString})
+        f.Close()
+        TexTraWord.My.Settings.WEB検索設定 = before
     End Sub
 
     <Fact>
