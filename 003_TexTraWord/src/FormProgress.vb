@@ -30,6 +30,7 @@ Public Class FormProgress
 
     End Sub
     Private _form_owner As Form
+    Private _thread As Threading.Thread
     Private _form_progress As FormProgress
     ''' <summary>
     ''' Set once, on the dialog's first activation. show waits on it so that later Invoke calls find
@@ -48,7 +49,7 @@ Public Class FormProgress
 
         _form_owner = form_owner
 
-        Dim _thread As New Threading.Thread(AddressOf show_form)
+        _thread = New Threading.Thread(AddressOf show_form)
         _form_progress.ShowInTaskbar = Me.ShowInTaskbar
 
         ' A background thread does not keep the process alive if the dialog never closes.
@@ -284,6 +285,8 @@ Public Class FormProgress
             ' Busy-waits until the dialog has actually disappeared.
             Do
             Loop While _form_progress.Visible
+            ' Mono's dialog thread is still destroying its windows (and the process-wide caret) here.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then _thread.Join()
 
             If Not IsNothing(_form_owner) Then
                 _form_owner.BringToFront()
