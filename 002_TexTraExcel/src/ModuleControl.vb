@@ -153,16 +153,7 @@ Public Module ModuleControl
                     If Type.GetType("Mono.Runtime") Is Nothing Then
                         lan_cell.Value = Not not_chk
                     Else
-                        ' Mono raises CellClick as the button goes down, toggles a clicked check box
-                        ' itself as it comes up and stores that when the edit ends: the value is set
-                        ' at the grid's MouseUp, which follows that toggle, once the edit is ended.
-                        Dim set_value As MouseEventHandler = Nothing
-                        set_value = Sub()
-                                        RemoveHandler grid.MouseUp, set_value
-                                        grid.EndEdit()
-                                        lan_cell.Value = Not not_chk
-                                    End Sub
-                        AddHandler grid.MouseUp, set_value
+                        set_check_value_on_mouse_up(grid, lan_cell, Not not_chk)
                     End If
                 End If
             End If

@@ -235,6 +235,24 @@ Module ModuleUtils
 
 #End Region
 
+#Region "チェックボックスセル"
+    ''' <summary>
+    ''' Sets a check box cell's value for a click under Mono, which raises CellClick as the button
+    ''' goes down, toggles a clicked check box itself as it comes up and stores that when the edit
+    ''' ends: the value is set at the grid's MouseUp, which follows that toggle, once the edit is
+    ''' ended.
+    ''' </summary>
+    Public Sub set_check_value_on_mouse_up(grid As DataGridView, cell As DataGridViewCell, value As Boolean)
+        Dim set_value As MouseEventHandler = Nothing
+        set_value = Sub()
+                        RemoveHandler grid.MouseUp, set_value
+                        grid.EndEdit()
+                        cell.Value = value
+                    End Sub
+        AddHandler grid.MouseUp, set_value
+    End Sub
+#End Region
+
 #End Region
 
 End Module

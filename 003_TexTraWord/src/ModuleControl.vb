@@ -96,19 +96,7 @@ Module ModuleControl
                             If Type.GetType("Mono.Runtime") Is Nothing Then
                                 .Value = Not val
                             Else
-                                ' Mono raises CellClick as the button goes down, toggles a clicked
-                                ' check box itself as it comes up and stores that when the edit
-                                ' ends: the value is set at the grid's MouseUp, which follows that
-                                ' toggle, once the edit is ended.
-                                Dim grid As DataGridView = sender
-                                Dim cell As DataGridViewCell = grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
-                                Dim set_value As MouseEventHandler = Nothing
-                                set_value = Sub()
-                                                RemoveHandler grid.MouseUp, set_value
-                                                grid.EndEdit()
-                                                cell.Value = Not val
-                                            End Sub
-                                AddHandler grid.MouseUp, set_value
+                                set_check_value_on_mouse_up(sender, CType(sender, DataGridView).Rows(e.RowIndex).Cells(e.ColumnIndex), Not val)
                             End If
                         End If
                     End With
