@@ -19,7 +19,7 @@ Public Class HostForm
     Private _refresh_view As Action
     Private _updating As Boolean
     Private ReadOnly _documents As New ComboBox With {.Dock = DockStyle.Top, .DropDownStyle = ComboBoxStyle.DropDownList}
-    ''' <summary>Set by a click or key outside this window: the view is refreshed when idle.</summary>
+    ''' <summary>Set by a click or key outside this window: the view is refreshed when this window's thread is idle (Mono raises Idle on every thread's message loop).</summary>
     Private _acted As Boolean
 
     Public Sub New(ByVal loaded As AddinHost.LoadedAddin)
@@ -50,7 +50,7 @@ Public Class HostForm
         AddHandler _documents.SelectedIndexChanged, Sub() If Not _updating Then run(Sub() documents()(_documents.SelectedIndex).Activate())
         after_action()
         Application.AddMessageFilter(Me)
-        AddHandler Application.Idle, Sub() If _acted Then _acted = False : after_action()
+        AddHandler Application.Idle, Sub() If _acted AndAlso Not InvokeRequired Then _acted = False : after_action()
         AddHandler FormClosing, Sub() _loaded.Ribbon.RaiseClose()
     End Sub
 
