@@ -299,7 +299,10 @@ Namespace Microsoft.Office.Interop.Word
         End Function
 
         Public Sub [Select]()
-            Document.Application.Selection.Range = New Range(Document, _start, _end)
+            Dim s = _start, e = _end
+            ' As in Word, an insertion point stays before the document's last paragraph mark.
+            If s = e AndAlso s > 0 AndAlso s = Document.content.Length Then s -= 1 : e = s
+            Document.Application.Selection.Range = New Range(Document, s, e)
         End Sub
     End Class
 
