@@ -150,11 +150,7 @@ Public Module ModuleControl
                     ' Any value that does not parse as Boolean, including Nothing, is treated as
                     ' unchecked, so the click sets it to True.
                     Boolean.TryParse(lan_cell.Value, not_chk)
-                    If Type.GetType("Mono.Runtime") Is Nothing Then
-                        lan_cell.Value = Not not_chk
-                    Else
-                        set_check_value_on_mouse_up(grid, lan_cell, Not not_chk)
-                    End If
+                    set_clicked_check_value(grid, lan_cell, Not not_chk)
                 End If
             End If
         End If

@@ -237,12 +237,15 @@ Module ModuleUtils
 
 #Region "チェックボックスセル"
     ''' <summary>
-    ''' Sets a check box cell's value for a click under Mono, which raises CellClick as the button
-    ''' goes down, toggles a clicked check box itself as it comes up and stores that when the edit
-    ''' ends: the value is set at the grid's MouseUp, which follows that toggle, once the edit is
-    ''' ended.
+    ''' Sets a clicked check box cell's value. Mono raises CellClick as the button goes down,
+    ''' toggles a clicked check box itself as it comes up and stores that when the edit ends: there
+    ''' the value is set at the grid's MouseUp, which follows that toggle, once the edit is ended.
     ''' </summary>
-    Public Sub set_check_value_on_mouse_up(grid As DataGridView, cell As DataGridViewCell, value As Boolean)
+    Public Sub set_clicked_check_value(grid As DataGridView, cell As DataGridViewCell, value As Boolean)
+        If Type.GetType("Mono.Runtime") Is Nothing Then
+            cell.Value = value
+            Return
+        End If
         Dim set_value As MouseEventHandler = Nothing
         set_value = Sub()
                         RemoveHandler grid.MouseUp, set_value

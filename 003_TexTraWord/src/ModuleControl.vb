@@ -93,11 +93,7 @@ Module ModuleControl
                             ' When Value is Nothing or not a boolean, val stays False, so the
                             ' click checks the cell.
                             Boolean.TryParse(.Value, val)
-                            If Type.GetType("Mono.Runtime") Is Nothing Then
-                                .Value = Not val
-                            Else
-                                set_check_value_on_mouse_up(sender, CType(sender, DataGridView).Rows(e.RowIndex).Cells(e.ColumnIndex), Not val)
-                            End If
+                            set_clicked_check_value(sender, CType(sender, DataGridView).Rows(e.RowIndex).Cells(e.ColumnIndex), Not val)
                         End If
                     End With
                 End If
