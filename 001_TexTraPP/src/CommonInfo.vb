@@ -150,7 +150,7 @@ Module CommonInfo
 
 
         If Not refresh Then
-            If lang_org = _lang_org_usable_dic_taiyaku AndAlso lang_trans = _lang_trans_usable_dic_taiyaku AndAlso Not IsNothing(_list_dic_term_use) Then
+            If lang_org = _lang_org_usable_dic_taiyaku AndAlso lang_trans = _lang_trans_usable_dic_taiyaku AndAlso Not IsNothing(_list_dic_taiyaku_use) Then
                 Return _list_dic_taiyaku_use
             End If
         End If
@@ -218,7 +218,7 @@ Module CommonInfo
             "Word.Application"
         }
 
-        For i As Integer = 0 To 0
+        For i As Integer = 0 To target_software.Length - 1
 
             ' A value of -1 means not yet detected, so each application is started at most once
             ' per session.

@@ -38,9 +38,10 @@ Module ModulePP
             For Each sld As PowerPoint.Slide In APP_PP.ActivePresentation.Slides
                 For Each shp As PowerPoint.Shape In sld.Shapes
                 Dim t As PowerPoint.Tags = shp.Tags
-                ' Tags are indexed from 1.
+                ' Tags are indexed from 1. A table holds its texts in its cells, not in a text frame
+                ' of its own, so its tag gives no pair.
                 For ind As Integer = 1 To t.Count
-                    If t.Name(ind) = TAG_TEXT_ORG Then
+                    If t.Name(ind) = TAG_TEXT_ORG AndAlso shp.HasTextFrame Then
 
                         Dim ti As New TextInfo(sld.SlideIndex, trim(t.Value(ind)), trim(shp.TextFrame.TextRange.Text))
                         ' Stored originals keep PowerPoint's character 11 line breaks; they become

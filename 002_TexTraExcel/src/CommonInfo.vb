@@ -177,7 +177,7 @@ Module CommonInfo
     Public Function get_version_info(Optional ByVal target As バージョン取得対象 = バージョン取得対象.All) As String
         Dim arr_check_obj As String() = New String() {"Excel.Application", "Word.Application"}
 
-        For i As Integer = 0 To 1 - 1
+        For i As Integer = 0 To arr_check_obj.Length - 1
             ' A version of -1 means not read yet. Once read, it is kept for the session and the
             ' application is not started again.
             If i = 0 AndAlso ((target And バージョン取得対象.Excel) = 0 OrElse excel_version <> -1) Then

@@ -329,32 +329,34 @@ CONTINUE_READ_DATA:
 
         With My.Settings
             ' Only keys present in the file are changed; the others keep their current settings.
+            ' The settings hold encrypted values (set_settings), so each plain value is encrypted
+            ' again; the screen password stays the hash the file holds.
             If dic.ContainsKey(P_NAME) Then
-                .API_USER = _dec(dic(P_NAME), need_dec)
+                .API_USER = encrypt(_dec(dic(P_NAME), need_dec))
             End If
             If dic.ContainsKey(P_KEY) Then
-                .API_KEY = _dec(dic(P_KEY), need_dec)
+                .API_KEY = encrypt(_dec(dic(P_KEY), need_dec))
             End If
             If dic.ContainsKey(P_SECRET) Then
-                .API_SECRET = _dec(dic(P_SECRET), need_dec)
+                .API_SECRET = encrypt(_dec(dic(P_SECRET), need_dec))
             End If
             If dic.ContainsKey(P_ServerURL) Then
-                .API_server_URL = _dec(dic(P_ServerURL), need_dec)
+                .API_server_URL = encrypt(_dec(dic(P_ServerURL), need_dec))
             End If
             If dic.ContainsKey(P_PROT) Then
-                .API_protocol = _dec(dic(P_PROT), need_dec)
+                .API_protocol = encrypt(_dec(dic(P_PROT), need_dec))
             End If
             If dic.ContainsKey(P_PURL) Then
-                .proxy = _dec(dic(P_PURL), need_dec)
+                .proxy = encrypt(_dec(dic(P_PURL), need_dec))
             End If
             If dic.ContainsKey(P_PPort) Then
-                .proxy_port = _dec(dic(P_PPort), need_dec)
+                .proxy_port = encrypt(_dec(dic(P_PPort), need_dec))
             End If
             If dic.ContainsKey(P_PID) Then
-                .proxy_id = _dec(dic(P_PID), need_dec)
+                .proxy_id = encrypt(_dec(dic(P_PID), need_dec))
             End If
             If dic.ContainsKey(P_PPass) Then
-                .proxy_password = _dec(dic(P_PPass), need_dec)
+                .proxy_password = encrypt(_dec(dic(P_PPass), need_dec))
             End If
 
             If dic.ContainsKey(P_Param1) Then

@@ -95,7 +95,7 @@ Public Class FormDialogDontShowMessageAgain
 
             ' メッセージの最大の文字位置を取得（RichTextBoxの幅を調整するため）
             Dim max As Integer = 0
-            For li As Integer = 0 To .TextLength - 2
+            For li As Integer = 0 To .TextLength - 1
                 Dim c = .GetPositionFromCharIndex(li).X
                 If max < c Then
                     max = c

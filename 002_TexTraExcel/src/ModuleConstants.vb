@@ -24,7 +24,7 @@ Public Module ModuleConstants
     Friend LANGUAGE_FOR_ORG() As Language = {Language.ja, Language.en, Language.cn, Language.tw}
     Public LANGUAGE_ENABLE_STYLE_CHECK() As Language = {Language.ja, Language.en, Language.cn, Language.tw}
     Public LANGUAGE_ENABLE_SPELL_CHECK() As Language = {Language.en}
-    Private langs_not_like_en As List(Of Language) = {Language.ja, Language.cn, Language.ko}.ToList()
+    Private langs_not_like_en As List(Of Language) = {Language.ja, Language.tw, Language.cn, Language.ko}.ToList()
 
 
     ''' <summary>
@@ -85,8 +85,7 @@ Public Module ModuleConstants
 
     'lang の言語で、単語と助詞・助動詞の間の半角スペースが必要かどうかを返す。
     Public Function need_space_like_english(lang As Language) As Boolean
-        ' Only ja, cn and ko are treated as unspaced. Every other language, tw included, counts as
-        ' spaced.
+        ' Only ja, tw, cn and ko are treated as unspaced. Every other language counts as spaced.
         Return Not langs_not_like_en.Contains(lang)
     End Function
 

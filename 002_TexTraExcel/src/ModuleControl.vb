@@ -93,10 +93,11 @@ Public Module ModuleControl
     Public Sub open_combo_in_grid(sender As Object, e As DataGridViewCellEventArgs)
         Dim grid As DataGridView = sender
 
-        If TypeOf grid.Columns(e.ColumnIndex) Is DataGridViewComboBoxColumn AndAlso
+        If e.ColumnIndex >= 0 AndAlso
+            TypeOf grid.Columns(e.ColumnIndex) Is DataGridViewComboBoxColumn AndAlso
             e.RowIndex >= 0 AndAlso
             grid.Rows(e.RowIndex).Cells(e.ColumnIndex).ReadOnly = False Then
-            ' BeginEdit(True) selects the cell text. Read-only cells and the header row never
+            ' BeginEdit(True) selects the cell text. Read-only cells and the header cells never
             ' enter edit.
             grid.BeginEdit(True)
         End If
@@ -110,7 +111,7 @@ Public Module ModuleControl
     Public Sub check_all_check_cell(sender As Object, e As DataGridViewCellEventArgs)
         Dim grid As DataGridView = sender
 
-        If TypeOf grid.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then
+        If e.ColumnIndex >= 0 AndAlso TypeOf grid.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then
             ''ヘッダクリック
             If e.RowIndex < 0 Then
                 Dim val_not_all_check As Boolean = False
@@ -173,7 +174,7 @@ Public Module ModuleControl
 
         If e.KeyCode = Keys.F2 Then
             Dim cell As DataGridViewCell = get_selected_cell(grid)
-            If IsNothing(cell) = False AndAlso cell.RowIndex >= 0 AndAlso TypeOf cell Is DataGridViewComboBoxCell Then
+            If IsNothing(cell) = False AndAlso cell.RowIndex >= 0 AndAlso TypeOf cell Is DataGridViewComboBoxCell AndAlso Not cell.ReadOnly Then
                 ' Handled keeps F2 from reaching later handlers once the drop-down opens. The
                 ' editing control is a combo editing control because the cell is a combo cell, and
                 ' BeginEdit(False) leaves its text unselected.
@@ -558,7 +559,7 @@ Public Module ModuleControl
         If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
             With CType(sender, DataGridView)
                 Dim cell As DataGridViewCell = .Rows(e.RowIndex).Cells(e.ColumnIndex)
-                If TypeOf cell Is DataGridViewComboBoxCell Then
+                If TypeOf cell Is DataGridViewComboBoxCell AndAlso Not cell.ReadOnly Then
                     ''カレントセルの変更で横スクロールが戻らないように保持
                     Dim first_col As Integer = .FirstDisplayedScrollingColumnIndex
                     .CurrentCell = cell

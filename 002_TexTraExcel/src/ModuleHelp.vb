@@ -12,7 +12,8 @@ Imports System.Windows.Forms
 Module ModuleHelp
 
     ''' <summary>
-    ''' Help key to link target. Built once by ready_url_table and kept for the life of the process.
+    ''' Help key to link target. Built by ready_url_table and, once read from the map, kept for the
+    ''' life of the process.
     ''' </summary>
     Private _table_url As Dictionary(Of String, String) = Nothing
 
@@ -197,7 +198,7 @@ Module ModuleHelp
 
         Dim path_help As String = dir_help + ModuleConstants.APPLICATION_NAME + ".chm"
 
-        Dim url As String = get_url(key, dir_help)
+        Dim url As String = get_url(key, dir_help & "help_map.txt")
 
         If (String.IsNullOrWhiteSpace(url)) Then
             Help.ShowHelp(New Form(), path_help)
@@ -222,7 +223,7 @@ Module ModuleHelp
         Dim path_menu As String = dir_help & "htmls\htmls\メイン.html"
 
         ' html に記述されている、指定された飛び先を取得します。
-        Dim url As String = get_url(key, dir_help)
+        Dim url As String = get_url(key, dir_help & "help_map.txt")
 
         '(修正)
         ' local にある TexTra.html 内に記載されている URL では、通常のフォルダへのアクセスになってしまいます。
@@ -267,8 +268,8 @@ Module ModuleHelp
     ''' <param name="path_dir_help">ヘルプの入ったフォルダ名</param>
     Private Sub ready_url_table(path_dir_help As String)
         ' url 取得用ハッシュ
-        If (Not IsNothing(_table_url)) Then
-            ' Loaded only once. Later calls reuse the first result whatever path they pass.
+        If (Not IsNothing(_table_url) AndAlso _table_url.Count > 0) Then
+            ' Loaded once a map has been read. Later calls reuse it whatever path they pass.
             Exit Sub
         End If
 
@@ -277,8 +278,8 @@ Module ModuleHelp
 
         ' help_map が存在するかチェック
         If (Not File.Exists(path_dir_help)) Then
-            ' A missing map leaves both tables empty but not Nothing, so loading is not retried in
-            ' this process.
+            ' A missing map leaves both tables empty but not Nothing, so loading is retried on the
+            ' next call, once the manual may have been extracted.
             Exit Sub
         End If
 

@@ -122,11 +122,11 @@ Module ModuleText
         For Each line In list_datas
             Dim list_row As New List(Of String)()
             For Each cell In line
-                ' Only tabs are removed. A line feed inside a cell still splits the row when the
-                ' file is read back.
+                ' Tabs and line breaks are removed, so a cell never splits its row when the file is
+                ' read back.
                 If (remove_tab) Then
-                    ' 保存時はタブ文字を除外する。
-                    cell = Replace(cell, vbTab, "")
+                    ' 保存時はタブ文字と改行を除外する。
+                    cell = Replace(Replace(Replace(cell, vbTab, ""), vbCr, ""), vbLf, "")
                 End If
                 list_row.Add(cell)
             Next
@@ -186,21 +186,25 @@ Module ModuleText
         Dim list_lines As String() = str_tsv.Split(CChar(vbLf))
         For i = 0 To list_lines.Length - 1
             ' 行を連結
-            str = list_lines(i)
+            ' A CR before the line feed is dropped, so CRLF lines close their quotes too.
+            str = Regex.Replace(list_lines(i), "\r$", "")
             buff_line.Append(str)
 
             If (String.IsNullOrWhiteSpace(str)) Then
+                ' A blank line outside a cell starts nothing.
+                If (String.IsNullOrWhiteSpace(buff_line.ToString())) Then buff_line.Clear()
                 Continue For
             End If
 
             ' 行頭のダブルクオーテーションの連続を取得。奇数個でない場合は閉じられていないとみなし次の行を読む。
-            lengthS = Regex.Match(str, "^""+").Length
+            ' The start is that of the row's first line, which may be an earlier one.
+            lengthS = Regex.Match(buff_line.ToString(), "^""+").Length
 
             ' 行末のダブルクオーテーションの連続を取得。奇数個でない場合は閉じられていないとみなし次の行を読む。
             lengthE = Regex.Match(str, """+$").Length
 
-            ' Only lines that start and end with an odd-length run of quotes are parsed. Any other
-            ' line yields no row.
+            ' Only a row that starts and ends with an odd-length run of quotes is parsed. Until it
+            ' ends so, the next line is read into it.
             If (lengthS Mod 2) <> 1 OrElse
                (lengthE Mod 2) <> 1 Then
 
@@ -209,6 +213,8 @@ Module ModuleText
                 Continue For
             End If
 
+            ' The row is every line read since the last row.
+            str = buff_line.ToString()
             ' 次の行は新しい行とみなします。
             buff_line.Clear()
 

@@ -93,6 +93,8 @@ Module ModuleXML
 
             Dim b As Boolean = False
             Dim type As Type = pi.PropertyType
+            ' enumは整数で保存されているので、その型で変換する
+            If type.BaseType Is GetType(System.Enum) Then type = [Enum].GetUnderlyingType(type)
             For Each m As MethodInfo In type.GetMethods()
                 If m.Name = "ToString" AndAlso type.Name = m.DeclaringType.Name Then
                     b = True : Exit For
@@ -173,13 +175,13 @@ Module ModuleXML
             If IsNothing(xdoc) Then
                 Return False
             End If
-            ' Every child element whose name matches a MySettings property is set, whether or not
-            ' it is in _list_items_settings.
+            ' Only child elements named in _list_items_settings, the ones save_my_setup writes,
+            ' are set; any other element is ignored.
             Dim root_elm As XmlElement = xdoc.GetElementsByTagName(ModuleConstants.APPLICATION_NAME_CD & "Settings")(0)
             Dim type_my_settings As Type = GetType(My.MySettings)
             For Each elm As XmlElement In root_elm.ChildNodes
                 Dim x As PropertyInfo = type_my_settings.GetProperty(elm.Name)
-                If Not IsNothing(x) Then
+                If Not IsNothing(x) AndAlso _list_items_settings.Contains(elm.Name) Then
                     ' The attribute is always a String, so a non-string setting makes SetValue
                     ' throw; settings set before that stay in memory but are not saved.
                     x.SetValue(My.Settings, elm.GetAttribute("value"), Nothing)

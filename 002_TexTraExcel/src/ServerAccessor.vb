@@ -1101,10 +1101,9 @@ Module ServerAccessor
                     If contentText Is Nothing Then
                         Throw New ArgumentNullException("contentText")
                     End If
-                    ' The body is read only when ContentLength is positive; when the length header
-                    ' is absent ContentLength is -1 and contentText keeps the value it came in
-                    ' with.
-                    If webResponse.ContentLength > 0 Then
+                    ' The body is read unless ContentLength says it is empty; a chunked reply or one
+                    ' without the length header gives -1 and is read to its end.
+                    If webResponse.ContentLength <> 0 Then
                         Using readStream As New IO.StreamReader(webResponse.GetResponseStream)
                             contentText = readStream.ReadToEnd
                         End Using
@@ -1369,7 +1368,10 @@ Module ServerAccessor
         ''' <returns>返却されるステータスコード</returns>
         ''' <remarks></remarks>
         Public Function GetContent(ByVal method As String, ByVal requestUri As System.Uri, ByVal param As System.Collections.Generic.Dictionary(Of String, String), ByRef content As String, ByVal headerInfo As System.Collections.Generic.Dictionary(Of String, String)) As HttpStatusCode
-            Dim request As HttpWebRequest = CreateRequest(method, requestUri, param, False)
+            ' A form body is written only after the headers below: once writing has started, a
+            ' request takes no more headers.
+            Dim has_body As Boolean = (method = "POST") OrElse (method = "PUT")
+            Dim request As HttpWebRequest = CreateRequest(method, requestUri, If(has_body, Nothing, param), False)
 
             request.UserAgent = "TexTra Excel TORROLIX"
 
@@ -1378,6 +1380,11 @@ Module ServerAccessor
             ' key and secret alone.
             If String.IsNullOrEmpty(token) Then
                 AppendOAuthInfo(request, param, token, tokenSecret)
+            End If
+            If has_body AndAlso Not IsNothing(param) Then
+                Using writeStream As New IO.StreamWriter(request.GetRequestStream)
+                    writeStream.Write(CreateQueryString(param))
+                End Using
             End If
 
             If content Is Nothing Then

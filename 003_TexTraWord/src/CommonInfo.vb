@@ -125,7 +125,7 @@ Module CommonInfo
         resp_bean = New ServerAccessor.APIResponseBean
         lang_org = If(lang_org <> ModuleConstants.Language.none, lang_org, My.Settings.lang_org)
         lang_trans = If(lang_trans <> ModuleConstants.Language.none, lang_trans, My.Settings.lang_trans)
-        If refresh = False AndAlso lang_org = _lang_org_usable_dic_taiyaku AndAlso lang_trans = _lang_trans_usable_dic_taiyaku AndAlso IsNothing(_list_dic_term_use) = False Then
+        If refresh = False AndAlso lang_org = _lang_org_usable_dic_taiyaku AndAlso lang_trans = _lang_trans_usable_dic_taiyaku AndAlso IsNothing(_list_dic_taiyaku_use) = False Then
             Return _list_dic_taiyaku_use
         End If
         ' 除外リストに入ってる辞書を除く 
@@ -182,7 +182,7 @@ Module CommonInfo
     Private word_version As Integer = -1
     Public Function get_version_info(Optional ByVal target As バージョン取得対象 = バージョン取得対象.All) As String
         Dim list_target As String() = New String() {"Excel.Application", "Word.Application"}
-        For i As Integer = 0 To 0
+        For i As Integer = 0 To list_target.Length - 1
             ' Skip when this target's bit is not requested or its version is already cached.
             If i = 0 AndAlso ((target And バージョン取得対象.Excel) = 0 OrElse excel_version <> -1) Then
                 Continue For

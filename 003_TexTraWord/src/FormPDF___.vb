@@ -91,7 +91,8 @@ Public Class FormPDF読込み
             '改ページで改行する。
             str_result = Replace(str_result, vbFormFeed, vbCrLf & vbCrLf)
             '上記以外かクリップボードに出力する。
-            Clipboard.SetText(str_result)
+            ' SetText refuses an empty text, so an empty result leaves the clipboard as it is.
+            If str_result <> "" Then Clipboard.SetText(str_result)
         End If
         '入力内容を記録する。
         My.Settings.PDF_path = _path_pdf
@@ -253,7 +254,7 @@ Public Class FormPDF読込み
         ' One writing direction applies to every page in the import.
         For Each page_info In list_page_info
             Dim list_line = make_line_info(dic_page_info.Item(page_info), is_horizontal)
-            Dim list_paragraph_info = make_paragraph_info(list_line)
+            Dim list_paragraph_info = make_paragraph_info(list_line, is_horizontal)
             page_info.list_paragraph_info = list_paragraph_info
         Next
         Return list_page_info
@@ -290,7 +291,7 @@ Public Class FormPDF読込み
             If is_horizontal AndAlso Not (rect.Top <= rect_pre.Bottom + rect_pre.Height * 0.5 AndAlso
                  rect.Bottom >= rect_pre.Top - rect_pre.Height * 0.5 AndAlso
                  rect.Left - text_info.font_size <= rect_pre.Right AndAlso rect_pre.Right <= rect.Right) OrElse
-                Not (rect.Left <= rect_pre.Right + rect_pre.Width * 0.5 AndAlso
+                Not is_horizontal AndAlso Not (rect.Left <= rect_pre.Right + rect_pre.Width * 0.5 AndAlso
                  rect.Right >= rect_pre.Left - rect_pre.Width * 0.5 AndAlso
                  rect.Top - text_info.font_size <= rect_pre.Bottom AndAlso rect_pre.Bottom <= rect.Bottom) Then
                 '別の行なら新しい行情報を作る。
@@ -450,7 +451,7 @@ Public Class FormPDF読込み
                 Return False
             End If
 
-            Dim reg As Regex = New Regex("\d+")
+            Dim reg As Regex = New Regex("^\d+$")
             If Not reg.IsMatch(result) Then
                 MsgBox(MSG_ERR, MsgBoxStyle.Exclamation)
                 Return False
@@ -475,11 +476,11 @@ Public Class FormPDF読込み
     End Function
 
     ''' <summary>
-    ''' Lines are collected only while the process is still running. A Nothing line from e.Data is
-    ''' stored as an empty line.
+    ''' Lines are collected from the current run's process, also those read after it has exited. A
+    ''' Nothing line from e.Data is stored as an empty line.
     ''' </summary>
     Private Sub p_OutputDataReceived_security_check(sender As Object, e As DataReceivedEventArgs)
-        If _process_read_pdf.HasExited Then
+        If sender IsNot _process_read_pdf Then
             Return
         End If
         Dim message As String = If(e.Data, "")
@@ -587,7 +588,9 @@ Public Class FormPDF読込み
     ''' </summary>
     Private Sub p_OutputDataReceived(sender As Object, e As DataReceivedEventArgs)
         Dim process = _process_read_pdf
-        If process.HasExited Then
+        ' Lines read after the process has exited still count: the last ones may carry the error
+        ' marker.
+        If sender IsNot process Then
             Return
         End If
 
@@ -601,7 +604,7 @@ Public Class FormPDF読込み
         If frm.cancel Then
             ' Killing the process lets WaitForExit in extract_from_pdf return. The caller then
             ' sees the cancel flag and returns Nothing.
-            process.Kill()
+            If Not process.HasExited Then process.Kill()
             Return
         End If
 
@@ -664,6 +667,8 @@ Public Class FormPDF読込み
             Dim l_info1 As LineTextInfo = l_info
             Dim is_second_line As Boolean = True
             Dim same_paragraph As Integer = -1
+            ' The result for the line taken, which later rejected candidates do not overwrite.
+            Dim same_paragraph_next As Integer = -1
 
             While True
                 Dim rect_pre As RectangleDbl = l_info_pre.rect
@@ -690,6 +695,7 @@ Public Class FormPDF読込み
                     End If
 
                     l_info_next = l_info3
+                    same_paragraph_next = same_paragraph
                 Next
                 ' When no remaining line qualifies, the paragraph is complete.
                 If IsNothing(l_info_next) Then
@@ -700,7 +706,7 @@ Public Class FormPDF読込み
 
                 ' The loop goes on only while same_paragraph is 1. A result of 2 adds the line and
                 ' then closes the paragraph.
-                If same_paragraph <> 1 Then
+                If same_paragraph_next <> 1 Then
                     Exit While
                 End If
                 l_info_pre = l_info_next

@@ -120,13 +120,14 @@ Public Class FormProgress
         _form_progress.ProgressBar.Value = _progress_value
     End Sub
     Public Sub dont_cancel()
-        _form_progress.ButtonCancel.Enabled = False
+        _form_progress.Invoke(New MethodInvoker(Sub() _form_progress.ButtonCancel.Enabled = False))
     End Sub
     Public Sub continue_activation(activate As Boolean)
         '「Clientメソッドを呼び出せるスレッドとは別のスレッドからアクセスされました。」
         'となる場合が有る為タイマーでアクティベート
 
-        _form_progress.TimerFormActivate.Enabled = activate
+        ' The timer is switched on the dialog's thread, so that its ticks run there.
+        _form_progress.Invoke(New MethodInvoker(Sub() _form_progress.TimerFormActivate.Enabled = activate))
     End Sub
     Public Property cancel As Boolean
         Get

@@ -120,6 +120,8 @@ Public Class FormWeb検索設定
             If .SelectedCells.Count = 0 Then Return
 
             Dim _index As Integer = .SelectedCells(0).RowIndex
+            ' Removing the row drops its cells from the selection, so the column is kept here.
+            Dim _column As Integer = .SelectedCells(0).ColumnIndex
             Dim _row = .Rows(_index)
             ' One handler serves both buttons; the sender decides the direction.
             Dim _moveUp As Boolean = sender Is ButtonSiteUp
@@ -134,7 +136,7 @@ Public Class FormWeb検索設定
             ' The index was computed before the removal, so it already lands correctly: moving row
             ' 2 down removes it, then inserting at 3 places it after the row that shifted up to 2.
             .Rows.Insert(_insertPos, _row)
-            .CurrentCell = .Rows(_insertPos).Cells(.SelectedCells(0).ColumnIndex)
+            .CurrentCell = .Rows(_insertPos).Cells(_column)
 
         End With
 
@@ -293,8 +295,8 @@ Public Class FormWeb検索設定
                 MsgBox(get_message(1, 1502), MsgBoxStyle.Exclamation)
                 Return
             End If
-            ' Every "***" in the URL is replaced by the sample keyword text.
-            _url = Regex.Replace(_url, "\*\*\*", ComboBoxKeyWord.Text)
+            ' Every "***" in the URL is replaced by the sample keyword text, taken literally.
+            _url = Replace(_url, "***", ComboBoxKeyWord.Text)
 
             Try
                 ' The URL is handed to the shell; any failure, such as a malformed address, shows

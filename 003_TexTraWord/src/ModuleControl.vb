@@ -118,7 +118,7 @@ Module ModuleControl
             If e.KeyCode = Keys.F2  'make handler for F2
                 Dim selected_cell As DataGridViewCell = get_selected_cell(CType(sender, DataGridView))
                 If Not IsNothing(selected_cell) Then
-                    If selected_cell.RowIndex >= 0 AndAlso TypeOf selected_cell Is DataGridViewComboBoxCell
+                    If selected_cell.RowIndex >= 0 AndAlso TypeOf selected_cell Is DataGridViewComboBoxCell AndAlso Not selected_cell.ReadOnly
                         e.Handled = True
                         .BeginEdit(False)
                         CType(.EditingControl, DataGridViewComboBoxEditingControl).DroppedDown = True
@@ -284,7 +284,7 @@ Module ModuleControl
                 Return Nothing
             End If
             'selected cell of index is -1, when whole  row is selected
-            If .Rows(.SelectedCells(0).RowIndex).Index < 0 Then
+            If .SelectedCells(0).RowIndex < 0 Then
                 Return Nothing
             End If
             Return .SelectedCells(0)
@@ -302,7 +302,7 @@ Module ModuleControl
                 Return
             End If
             Dim cell As DataGridViewCell = .Rows(e.RowIndex).Cells(e.ColumnIndex)
-            If TypeOf cell Is DataGridViewComboBoxCell Then
+            If TypeOf cell Is DataGridViewComboBoxCell AndAlso Not cell.ReadOnly Then
                 Dim prev_displayed_index As Integer = .FirstDisplayedScrollingColumnIndex
 
                 ' Setting CurrentCell can scroll the grid horizontally, so the first displayed

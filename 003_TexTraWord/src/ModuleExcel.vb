@@ -265,7 +265,7 @@ Module ModuleExcel
             ' 値の設定を受け付けない場合がある
             Try
                 ' Skips the write when the cell already holds the value.
-                If cel.Value() = value Then
+                If CStr(cel.Value()) = value Then
                     Return
                 End If
                 cel.Value() = value
@@ -273,8 +273,9 @@ Module ModuleExcel
             End Try
 
             ' Excel can turn or reject some text, such as values that look like numbers or
-            ' formulas. A leading apostrophe stores the value as literal text.
-            If cel.Value() <> value Then
+            ' formulas. A leading apostrophe stores the value as literal text. The cell is read as
+            ' text, so "007" turned into 7 no longer compares equal to the value.
+            If CStr(cel.Value()) <> value Then
                 Try
                     cel.Value() = "'" + value
                 Catch

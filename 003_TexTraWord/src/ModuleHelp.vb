@@ -132,7 +132,7 @@ Module ModuleHelp
     End If
 
     Dim path_chm As String = path_dir_help + APPLICATION_NAME + ".chm"
-    Dim url As String = get_url(key, path_dir_help)
+    Dim url As String = get_url(key, path_dir_help & "help_map.txt")
 
     If String.IsNullOrWhiteSpace(url) Then
       Help.ShowHelp(New Form(), path_chm)
@@ -148,7 +148,7 @@ Module ModuleHelp
     End If
 
     Dim path_本体 As String = path_dir_help & "htmls\htmls\メイン.html"
-    Dim url As String = get_url(key, path_dir_help)
+    Dim url As String = get_url(key, path_dir_help & "help_map.txt")
 
     ' Only the file-name part of the mapped URL is substituted.
     Dim path_html As String = Replace(path_本体, "メイン.html", "TexTra Word.html")
@@ -170,11 +170,11 @@ Module ModuleHelp
   End Function
 
   ''' <summary>
-  ''' Loads once per process from the first path given; later paths are ignored. A missing file
-  ''' leaves both tables empty for the rest of the session.
+  ''' Loads once per process from the first path whose map is read; later paths are ignored. A
+  ''' missing file leaves both tables empty until a later call finds it.
   ''' </summary>
   Private Sub ready_url_table(path_dir_help As String)
-    If Not IsNothing(_table_url) Then
+    If Not IsNothing(_table_url) AndAlso _table_url.Count > 0 Then
       Return
     End If
     _table_url = New Dictionary(Of String, String)

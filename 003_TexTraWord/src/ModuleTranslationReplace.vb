@@ -182,8 +182,8 @@ Module ModuleTranslationReplace
   End Function
 
   Public Function do_翻訳補正_翻訳後(rep_info As TranslationReplaceInfo) As String
-    ' Selects by source language, whereas restore_org selects by target language.
-    Dim _rules As List(Of method_rule) = If(rep_info.lang_org = Language.ja, _rules_after_ja, _rules_after_en)
+    ' Selects by target language, as restore_org does: the rules work on the translation.
+    Dim _rules As List(Of method_rule) = If(rep_info.lang_trs = Language.ja, _rules_after_ja, _rules_after_en)
     For Each rule As method_rule In _rules
       rule.Invoke(rep_info)
     Next
@@ -241,11 +241,11 @@ Module ModuleTranslationReplace
   End Sub
 
   Private Sub rule_00002(info As TranslationReplaceInfo)
-    info.lang_trs = Regex.Replace(info.lang_trs, ",", "、")
+    info.text_trs = Regex.Replace(info.text_trs, ",", "、")
   End Sub
 
   Private Sub rule_00001(info As TranslationReplaceInfo)
-    info.lang_trs = Regex.Replace(info.lang_trs, "。 +", "。")
+    info.text_trs = Regex.Replace(info.text_trs, "。 +", "。")
   End Sub
 
 

@@ -161,8 +161,8 @@ Module ModuleWordDoc
     ''' is set again on each step.
     ''' </summary>
     Public Function get_page_range(ByVal rng_target As Word.Range) As Word.Range
-        ' The page is taken from the end of the target range.
-        Dim ind_page As Integer = CInt(rng_target.Information(WdInformation.wdActiveEndPageNumber))
+        ' The page is taken from the start of the target range, where both walks begin.
+        Dim ind_page As Integer = CInt(get_range(rng_target.Start).Information(WdInformation.wdActiveEndPageNumber))
         Dim rng As Word.Range = get_range(rng_target.Start)
         While rng.MoveEnd(WdUnits.wdCharacter, 1) = 1
             Cursor.Current = Cursors.WaitCursor
@@ -254,10 +254,12 @@ Module ModuleWordDoc
                     ' into a comment instead, the body text is left as it is.
                     Dim コメントに訳文 As Boolean = My.Settings.翻訳_コメントに訳文 AndAlso Not コメントに原文
                     Try
+                        ' Where the text stays, its footnotes stay too, and no translated ones are
+                        ' added beside them.
                         '目次内は処理しない
-                        If is_in_Mokuji(rng_text, doc) Then GoTo PASS_目次内
+                        If is_in_Mokuji(rng_text, doc) Then list_fn.Clear() : GoTo PASS_目次内
                         '訳文を挿入
-                        If Not コメントに訳文 Then rng_text.Text = txt_trs2
+                        If Not コメントに訳文 Then rng_text.Text = txt_trs2 Else list_fn.Clear()
                         Dim コメント As Comment = Nothing
                         If コメントに原文 Then 'コメントに原文を挿入
                             コメント = doc.Comments.Add(rng_text, txt_org2)
@@ -308,9 +310,9 @@ PASS_目次内:
     Private Function is_in_Mokuji(ByVal rng As Word.Range, ByVal doc As Document) As Boolean
         For Each toc As TableOfContents In doc.TablesOfContents
             Dim rng_目次 As Word.Range = toc.Range
-            ' The bounds are inclusive, so a range that only touches the table of contents counts
-            ' as inside it.
-            If rng.Start <= rng_目次.End AndAlso rng.End >= rng_目次.Start Then
+            ' A range that only touches the table of contents, such as a heading right after it,
+            ' is not inside it.
+            If rng.Start < rng_目次.End AndAlso rng.End > rng_目次.Start Then
                 Return True
             End If
         Next

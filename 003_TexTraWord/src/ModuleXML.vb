@@ -108,10 +108,11 @@ Module ModuleXML
 
             Dim found_ToString As Boolean = False
             Dim prop_type As Type = prop_info.PropertyType
+            ' Enum properties were written as their numeric value, so they are read back as their
+            ' underlying type.
+            If prop_type.BaseType Is GetType(System.Enum) Then prop_type = [Enum].GetUnderlyingType(prop_type)
             Dim mi As MethodInfo
             For Each mi In prop_type.GetMethods
-                ' Enum properties are never read back here, because their ToString is declared by
-                ' System.Enum, not by the enum type.
                 If mi.Name = "ToString" AndAlso prop_type.Name = mi.DeclaringType.Name Then found_ToString = True : Exit For
             Next
             Try
@@ -191,10 +192,10 @@ Module ModuleXML
             Dim t As Type = GetType(My.MySettings)
             For Each elm As XmlElement In root_elm.ChildNodes
                 Dim prop As PropertyInfo = t.GetProperty(elm.Name)
-                If Not IsNothing(prop) Then
-                    ' Any child named like a settings property is applied, not only the exported
-                    ' ones. The value is a string, so a non-string property throws here. The
-                    ' settings set before it stay in memory unsaved, and the call returns False.
+                If Not IsNothing(prop) AndAlso _list_items_settings.Contains(elm.Name) Then
+                    ' Only the exported settings are applied. The value is a string, so a
+                    ' non-string property throws here. The settings set before it stay in memory
+                    ' unsaved, and the call returns False.
                     prop.SetValue(My.Settings, elm.GetAttribute("value"), Nothing)
                 End If
             Next

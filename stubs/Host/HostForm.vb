@@ -274,7 +274,7 @@ Public Class HostForm
                 Dim all = app.ActivePresentation.Slides
                 slides.Items.Clear()
                 For i As Integer = 1 To all.Count
-                    slides.Items.Add(i & ": " & String.Join(" ", (From s As PowerPoint.Shape In all(i).Shapes Select s.TextFrame.TextRange.Text).ToArray).Replace(vbCr, " "))
+                    slides.Items.Add(i & ": " & String.Join(" ", (From s As PowerPoint.Shape In all(i).Shapes Where Not s.HasTable Select s.TextFrame.TextRange.Text).ToArray).Replace(vbCr, " "))
                 Next
                 For Each sld As PowerPoint.Slide In app.ActiveWindow.Selection.SlideRange
                     If sld.SlideIndex > 0 AndAlso sld.Parent Is app.ActivePresentation Then slides.SelectedIndices.Add(sld.SlideIndex - 1)

@@ -97,7 +97,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
                         Continue For
                 End Select
                 If f(0) = "" Then Continue For
-                last = New Shape(sld) With {.HasTextFrame = f(0) = "text" OrElse f(0) = "table", .HasTable = f(0) = "table"}
+                last = New Shape(sld) With {.HasTextFrame = f(0) = "text", .HasTable = f(0) = "table"}
                 If f(0) = "group" Then last.Type = MsoShapeType.msoGroup
                 If f.Length > 1 Then last.TextFrame.TextRange.Text = f(1)
                 containers.Peek.Add(last)
@@ -317,7 +317,14 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property Type As MsoShapeType = MsoShapeType.msoTextBox
         Public Property HasTextFrame As Boolean
         Public Property HasTable As Boolean
-        Public ReadOnly Property TextFrame As New TextFrame
+        Private ReadOnly _text_frame As New TextFrame
+        ''' <summary>As in PowerPoint, a table's frame holds no text frame: its cells' shapes do.</summary>
+        Public ReadOnly Property TextFrame As TextFrame
+            Get
+                If HasTable Then Throw New InvalidOperationException("This shape has no text frame.")
+                Return _text_frame
+            End Get
+        End Property
         Public ReadOnly Property Tags As New Tags
         Public ReadOnly Property GroupItems As New List(Of Shape)
         Public ReadOnly Property Table As Table
@@ -329,7 +336,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
 
         Friend Function clone(ByVal parent As Object) As Shape
             Dim shp As New Shape(parent) With {.Name = Name, .Type = Type, .HasTextFrame = HasTextFrame, .HasTable = HasTable}
-            shp.TextFrame.TextRange.Text = TextFrame.TextRange.Text
+            shp._text_frame.TextRange.Text = _text_frame.TextRange.Text
             For i As Integer = 1 To Tags.Count
                 shp.Tags.Add(Tags.Name(i), Tags.Value(i))
             Next

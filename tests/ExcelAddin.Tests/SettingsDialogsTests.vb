@@ -52,7 +52,10 @@ Public Class SettingsDialogsTests
             Dialogs.watch(DialogResult.Yes)
             Assert.True(FormAPI設定.load_api_setting_from_app_folder())
         Next
-        Assert.Equal({"user02", "key-0002", "secret-0001"}, {TexTraExcel.My.Settings.API_USER, TexTraExcel.My.Settings.API_KEY, ModuleText.decrypt(TexTraExcel.My.Settings.API_SECRET)})
+        Dim stored = {TexTraExcel.My.Settings.API_USER, TexTraExcel.My.Settings.API_KEY, TexTraExcel.My.Settings.API_SECRET}
+        ' The plain file's values are stored encrypted, as the dialog stores them.
+        Assert.Equal({"user02", "key-0002", "secret-0001"}, stored.Select(Function(v) ModuleText.decrypt(v)).ToArray)
+        Assert.DoesNotContain("user02", stored)
         IO.File.Delete(ini)
     End Sub
 
@@ -164,8 +167,14 @@ Public Class SettingsDialogsTests
         TexTraExcel.My.Settings.dic_word_dont_use = "ja" & vbTab & "ko" & vbTab & "9999"
         Assert.True(ModuleXML.save_my_setup(file))
         TexTraExcel.My.Settings.dic_word_dont_use = ""
+        ' A setting the backup does not hold, such as the server, is not taken from the file.
+        Dim xml = IO.File.ReadAllText(file).Replace("</TexTraExcelSettings>", "<API_server_URL value=""example.invalid"" /></TexTraExcelSettings>")
+        Assert.Contains("example.invalid", xml)
+        IO.File.WriteAllText(file, xml)
+        Dim server = TexTraExcel.My.Settings.API_server_URL
         Assert.True(ModuleXML.load_my_setup(file))
         Assert.Equal("ja" & vbTab & "ko" & vbTab & "9999", TexTraExcel.My.Settings.dic_word_dont_use)
+        Assert.Equal(server, TexTraExcel.My.Settings.API_server_URL)
         TexTraExcel.My.Settings.dic_word_dont_use = ""
     End Sub
 

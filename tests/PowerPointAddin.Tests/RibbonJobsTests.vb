@@ -53,7 +53,8 @@ Public Class RibbonJobsTests
         Assert.Equal("これは辞書です。" & vbCrLf & "機械翻訳は便利です。", pairs.Single.text_org)
         menu("翻訳_全スライド")
         Assert.Equal({"dictionary", "", "sentence."}, texts(prt.Slides(2)))
-        Assert.Equal(2, TexTra_PP.ModulePP.get_list_text_info().Count)
+        ' The translated table's tag gives no pair: a table has no text frame of its own.
+        Assert.Equal(1, TexTra_PP.ModulePP.get_list_text_info().Count)
     End Sub
 
     <Fact>
@@ -108,6 +109,8 @@ Public Class RibbonJobsTests
         Dim text = IO.File.ReadAllText(found).TrimStart(ChrW(&HFEFF))
         Assert.StartsWith("1" & vbTab & "これは辞書です。", text)
         Assert.Contains(vbTab & "this is dictionary.", text)
+        ' The original's line break stays inside its row.
+        Assert.Single(text.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries))
         IO.File.Delete(found)
     End Sub
 

@@ -44,6 +44,21 @@ Public Class PdfTests
         TexTraWord.My.Settings.PDF_行間 = 1
         form.Numeric行間.Value = 3
         Assert.Equal({"First lineSecond line"}, paragraphs_of(form, make_pdf({New String() {"First line", "Second line"}}, 20)))
+        ' A character raised a little above the others stays in their line.
+        Assert.Equal({"RaisedX"}, paragraphs_of(form, make_pdf({New String() {"Raised) Tj 1 Ts (X"}})))
+    End Sub
+
+    <Fact>
+    Public Sub 文字のないPDFはクリップボードに何も出さず終わる()
+        Dialogs.watch()
+        Environment.SetEnvironmentVariable("ComSpec", IO.Path.Combine(Host.AddinHost.repository_root(), "stubs", "bin", "cmd"))
+        Dim form As New TexTraWord.FormPDF読込み
+        Dim pdf = make_pdf({New String() {}})
+        form.GetType.GetField("_path_pdf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, pdf)
+        form.RadioOutputClipBoard.Checked = True
+        form.GetType.GetMethod("Button読込み_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form.Button読込み, EventArgs.Empty})
+        ' The import is stored as done.
+        Assert.Equal(pdf, TexTraWord.My.Settings.PDF_path)
     End Sub
 
 End Class

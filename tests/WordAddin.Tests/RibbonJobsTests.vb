@@ -65,6 +65,11 @@ Public Class RibbonJobsTests
         doc.Range(doc.Range.Text.Length - 3, doc.Range.Text.Length - 2).Select()
         TexTraWord.ModuleWordDoc.翻訳(1)
         Assert.EndsWith(ChrW(12) & "this is dictionary." & vbCr, doc.Range.Text)
+        ' With the translation in a comment the text keeps its footnote, and gets no second one.
+        Dim noted = document("これは辞書です。{^文です。}")
+        TexTraWord.My.Settings.翻訳_コメントに訳文 = True
+        TexTraWord.ModuleWordDoc.翻訳(2)
+        Assert.Equal({"文です。"}, noted.Footnotes.Cast(Of Word.Footnote).Select(Function(f) f.Range.Text).ToArray)
     End Sub
 
     <Fact>
