@@ -69,6 +69,7 @@ Public Module ModuleConstants
         End If
 
         Dim manifest As String = CStr(key.GetValue("Manifest"))
+        key.Close()
         If String.IsNullOrWhiteSpace(manifest) Then
             Return Nothing
         End If

@@ -579,6 +579,7 @@ Public Module ModuleBean
             cpy.api_name = Me.api_name
             cpy.lang_org = Me.lang_org
             cpy.lang_trs = Me.lang_trs
+            cpy.split = Me.split
             Return cpy
         End Function
     End Class

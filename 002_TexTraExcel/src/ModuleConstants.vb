@@ -69,6 +69,7 @@ Public Module ModuleConstants
         ' GetValue returns Nothing when the value is missing, and the whitespace check below
         ' catches that.
         Dim reg_val As String = key.GetValue("Manifest")
+        key.Close()
         If String.IsNullOrWhiteSpace(reg_val) Then
             Return Nothing
         End If

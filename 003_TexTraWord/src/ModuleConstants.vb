@@ -64,6 +64,7 @@ Public Module ModuleConstants
         Dim manifest As String
 
         manifest = key_registry.GetValue("Manifest")
+        key_registry.Close()
 
         If String.IsNullOrWhiteSpace(manifest) Then
             Return Nothing
