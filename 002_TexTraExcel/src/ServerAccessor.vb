@@ -1052,16 +1052,8 @@ Module ServerAccessor
             request.Method = method
 
             If (method = "POST") OrElse (method = "PUT") Then
+                ' The form body itself is written by WriteRequestBody, once the headers are set.
                 request.ContentType = "application/x-www-form-urlencoded"
-                If Not IsNothing(param) Then
-                    ' The form body is written while the request is created, so param must be
-                    ' complete before this call.
-                    Using writeStream As New IO.StreamWriter(request.GetRequestStream)
-                        writeStream.Write(CreateQueryString(param))
-                    End Using
-                End If
-
-
             End If
 
             'Cookieの設定
@@ -1074,6 +1066,21 @@ Module ServerAccessor
             Return request
 
         End Function
+
+        ''' <summary>
+        ''' POST・PUTのフォーム本文を書き込む
+        ''' </summary>
+        ''' <param name="request">ヘッダーを設定し終えたリクエスト</param>
+        ''' <param name="param">パラメーターのコレクション</param>
+        ''' <remarks>Once writing has started a request takes no more headers, so this comes after
+        ''' the user agent and the OAuth header.</remarks>
+        Protected Sub WriteRequestBody(ByVal request As HttpWebRequest, ByVal param As System.Collections.Generic.Dictionary(Of String, String))
+            If ((request.Method = "POST") OrElse (request.Method = "PUT")) AndAlso Not IsNothing(param) Then
+                Using writeStream As New IO.StreamWriter(request.GetRequestStream)
+                    writeStream.Write(CreateQueryString(param))
+                End Using
+            End If
+        End Sub
 
         ''' <summary>
         ''' レスポンス取得
@@ -1368,10 +1375,7 @@ Module ServerAccessor
         ''' <returns>返却されるステータスコード</returns>
         ''' <remarks></remarks>
         Public Function GetContent(ByVal method As String, ByVal requestUri As System.Uri, ByVal param As System.Collections.Generic.Dictionary(Of String, String), ByRef content As String, ByVal headerInfo As System.Collections.Generic.Dictionary(Of String, String)) As HttpStatusCode
-            ' A form body is written only after the headers below: once writing has started, a
-            ' request takes no more headers.
-            Dim has_body As Boolean = (method = "POST") OrElse (method = "PUT")
-            Dim request As HttpWebRequest = CreateRequest(method, requestUri, If(has_body, Nothing, param), False)
+            Dim request As HttpWebRequest = CreateRequest(method, requestUri, param, False)
 
             request.UserAgent = "TexTra Excel TORROLIX"
 
@@ -1381,11 +1385,7 @@ Module ServerAccessor
             If String.IsNullOrEmpty(token) Then
                 AppendOAuthInfo(request, param, token, tokenSecret)
             End If
-            If has_body AndAlso Not IsNothing(param) Then
-                Using writeStream As New IO.StreamWriter(request.GetRequestStream)
-                    writeStream.Write(CreateQueryString(param))
-                End Using
-            End If
+            WriteRequestBody(request, param)
 
             If content Is Nothing Then
                 Return GetResponse(request, headerInfo, False)
@@ -1562,6 +1562,7 @@ Module ServerAccessor
             ' oauth_verifier starts with "oauth_", so it is sent in the Authorization header. The
             ' POST body holds only the caller's parameter entries.
             AppendOAuthInfo(request, param, requestToken, "")
+            WriteRequestBody(request, parameter)
 
             Try
                 Dim content As String = ""

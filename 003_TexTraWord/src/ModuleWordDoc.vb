@@ -161,9 +161,9 @@ Module ModuleWordDoc
     ''' is set again on each step.
     ''' </summary>
     Public Function get_page_range(ByVal rng_target As Word.Range) As Word.Range
-        ' The page is taken from the start of the target range, where both walks begin.
-        Dim ind_page As Integer = CInt(get_range(rng_target.Start).Information(WdInformation.wdActiveEndPageNumber))
         Dim rng As Word.Range = get_range(rng_target.Start)
+        ' The page is taken from the start of the target range, where both walks begin.
+        Dim ind_page As Integer = CInt(rng.Information(WdInformation.wdActiveEndPageNumber))
         While rng.MoveEnd(WdUnits.wdCharacter, 1) = 1
             Cursor.Current = Cursors.WaitCursor
             If rng.Information(WdInformation.wdActiveEndPageNumber) <> ind_page Then
