@@ -1,8 +1,4 @@
-Imports Microsoft.VisualBasic.Logging
-Imports System.Data.SqlClient
 Imports Microsoft.Office.Tools.Ribbon
-Imports Office = Microsoft.Office.Core
-Imports Excel = Microsoft.Office.Interop.Excel
 
 Partial Public Class RibbonTexTra
 
@@ -25,7 +21,7 @@ Partial Public Class RibbonTexTra
             Me.btn_lang_changeEn_Ja.Label = "→"
         End If
         ' Called after the label flip, so the new arrow already shows when the pair changes.
-        Log.ChangeLangPair()
+        ChangeLangPair()
     End Sub
 
     Private Sub btn_lang_changeJa_Ch_Click(sender As Object, e As RibbonControlEventArgs) Handles btn_lang_changeJa_Ch.Click
@@ -34,7 +30,7 @@ Partial Public Class RibbonTexTra
         Else
             Me.btn_lang_changeJa_Ch.Label = "→"
         End If
-        Log.ChangeLangPair()
+        ChangeLangPair()
     End Sub
 
     Private Sub btnAPIwindow_Click(sender As Object, e As RibbonControlEventArgs) Handles btnAPIwindow.Click
@@ -52,15 +48,9 @@ Partial Public Class RibbonTexTra
         Buttonその他_Click(sender, e)
     End Sub
 
-    ''' <summary>矢印のボタン（クリックされた側）が示す向きの言語の組をドロップダウンで選び、保存する。</summary>
-    Private ReadOnly Property Log As RibbonTexTra
-        Get
-            Return Me
-        End Get
-    End Property
-
     Private ReadOnly _arrows_shown As New Dictionary(Of RibbonButton, String)
 
+    ''' <summary>矢印のボタン（クリックされた側）が示す向きの言語の組をドロップダウンで選び、保存する。</summary>
     Private Sub ChangeLangPair()
         For Each btn In {btn_lang_changeEn_Ja, btn_lang_changeJa_Ch}
             Dim shown As String = If(_arrows_shown.ContainsKey(btn), _arrows_shown(btn), "→")
