@@ -108,17 +108,17 @@ Module CommonInfo
         Next
 
         '言語の組み合わせに汎用辞書があれば一覧に追加する。
-        Dim tmpStr As String = ModuleConstants.get_lang_cd(lang_org) & "-" & ModuleConstants.get_lang_cd(lang_trans)
-        Dim tbl_gh As Dictionary(Of String, String) = ModuleConstants.table_dic_汎用
-        If tbl_gh.ContainsKey(tmpStr) Then
-            Dim info_kh As New ModuleBean.TermDicInfo
+        Dim lang_pair_cd As String = ModuleConstants.get_lang_cd(lang_org) & "-" & ModuleConstants.get_lang_cd(lang_trans)
+        Dim table_general_dic As Dictionary(Of String, String) = ModuleConstants.table_dic_汎用
+        If table_general_dic.ContainsKey(lang_pair_cd) Then
+            Dim info_general_dic As New ModuleBean.TermDicInfo
             ' The general dictionary is added after filtering, so the user's disabled list can
             ' never remove it.
-            list_dic.Add(info_kh)
-            info_kh.id = tbl_gh(tmpStr)
-            info_kh.source_language = lang_org
-            info_kh.target_language = lang_trans
-            info_kh.name = My.Resources.mes_0602
+            list_dic.Add(info_general_dic)
+            info_general_dic.id = table_general_dic(lang_pair_cd)
+            info_general_dic.source_language = lang_org
+            info_general_dic.target_language = lang_trans
+            info_general_dic.name = My.Resources.mes_0602
         End If
 
         ' The cache is updated only after a successful search. An error return leaves the
@@ -160,13 +160,13 @@ Module CommonInfo
 
         Dim list_taiyaku_dic As New List(Of ModuleBean.TaiyakuDicInfo)
 
-        Dim list_use = New List(Of String)
-        Dim src_use_tsv = ModuleText.get_tsv_unescaped(del_taiyaku_tsv)
-        Dim lang_org_id = ModuleConstants.get_lang_cd(lang_org)
-        Dim lang_trans_id = ModuleConstants.get_lang_cd(lang_trans)
-        For Each aryDeactive As String() In src_use_tsv
-            If aryDeactive(0) = lang_org_id AndAlso aryDeactive(1) = lang_trans_id Then
-                list_use.Add(aryDeactive(2))
+        Dim list_del = New List(Of String)
+        Dim src_del_tsv = ModuleText.get_tsv_unescaped(del_taiyaku_tsv)
+        Dim lang_org_cd = ModuleConstants.get_lang_cd(lang_org)
+        Dim lang_trans_cd = ModuleConstants.get_lang_cd(lang_trans)
+        For Each aryDeactive As String() In src_del_tsv
+            If aryDeactive(0) = lang_org_cd AndAlso aryDeactive(1) = lang_trans_cd Then
+                list_del.Add(aryDeactive(2))
             End If
         Next
 
@@ -186,7 +186,7 @@ Module CommonInfo
         End If
 
         For Each taiyaku_dic_info As ModuleBean.TaiyakuDicInfo In taiyaku_dic_info_list
-            If Not list_use.Contains(taiyaku_dic_info.id) Then
+            If Not list_del.Contains(taiyaku_dic_info.id) Then
                 list_taiyaku_dic.Add(taiyaku_dic_info)
             End If
         Next
@@ -239,7 +239,7 @@ Module CommonInfo
             ' This stops quit from showing a prompt.
             app.DisplayAlerts = False
             app.quit()
-            If System.Runtime.InteropServices.Marshal.IsComObject(app) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
+            If Marshal.IsComObject(app) Then Marshal.ReleaseComObject(app)
             app = Nothing
 
             Dim int_version As Integer = 0

@@ -241,7 +241,7 @@ Public Module ModuleConstants
 
     Public API_SERVER_URL_MINHON As String = "mt-translation-api.example"
 
-    Friend FILE_API_INIT_FILE As Object = "api.ini"
+    Friend FILE_API_INIT_FILE As String = "api.ini"
 
     '移動先ではなくファイル毎の言語を対象にしている点に注意
     Friend LANGUAGE_FOR_ORG() As Language = {Language.ja, Language.en, Language.cn, Language.tw}

@@ -44,9 +44,9 @@ Module ModulePP
                     If t.Name(ind) = TAG_TEXT_ORG AndAlso shp.HasTextFrame Then
 
                         Dim ti As New TextInfo(sld.SlideIndex, trim(t.Value(ind)), trim(shp.TextFrame.TextRange.Text))
-                        ' Stored originals keep PowerPoint's character 11 line breaks; they become
+                        ' Stored originals keep PowerPoint's vertical tab line breaks; they become
                         ' CRLF for the pair listing.
-                        ti.text_org = Replace(ti.text_org, ChrW(&HB), vbCrLf)
+                        ti.text_org = Replace(ti.text_org, vbVerticalTab, vbCrLf)
                         target_list.Add(ti)
 
                     End If
@@ -193,9 +193,9 @@ Module ModulePP
         End If
 
         Dim text_trans As String = CType(result.value, AutoTransInfo).text_translated
-        ' Each LF from the service becomes character 11, which PowerPoint treats as a line break
+        ' Each LF from the service becomes a vertical tab, which PowerPoint treats as a line break
         ' inside a paragraph rather than a new paragraph (vbCr).
-        text_trans = Replace(text_trans, vbLf, ChrW(&HB))
+        text_trans = Replace(text_trans, vbLf, vbVerticalTab)
         shp.TextFrame.TextRange.Text = text_trans
         ' The tag is written only after the new text is set, so a shape whose request failed keeps
         ' its text and stays untagged.
@@ -224,7 +224,7 @@ Module ModulePP
                 End If
 
                 Dim text_trans As String = CType(result.value, AutoTransInfo).text_translated
-                text_trans = Replace(text_trans, vbLf, ChrW(&HB))
+                text_trans = Replace(text_trans, vbLf, vbVerticalTab)
                 c.Shape.TextFrame.TextRange.Text = text_trans
                 ' The tag goes on the table shape, not the cell, and every translated cell writes
                 ' it again under the same name.

@@ -6,7 +6,7 @@ Imports TexTra_PP.ModuleBean
 
 Public Class RibbonTexTra
 
-    Private Sub RibbonRibbonTexTra_Load(sender As Object, e As RibbonUIEventArgs) Handles MyBase.Load
+    Private Sub RibbonTexTra_Load(sender As Object, e As RibbonUIEventArgs) Handles MyBase.Load
         localize()
     End Sub
 
@@ -109,11 +109,10 @@ Public Class RibbonTexTra
             End If
         End If
 
-        Dim mysetting = My.Settings
         ' The pair is saved on every change, so the next session restores the last selection.
-        mysetting.lang_org = language_1
-        mysetting.lang_trans = language_2
-        mysetting.Save()
+        My.Settings.lang_org = language_1
+        My.Settings.lang_trans = language_2
+        My.Settings.Save()
 
     End Sub
 
@@ -136,18 +135,18 @@ Public Class RibbonTexTra
         Dim show_point = Cursor.Position
 
         Dim cms As New ContextMenuStrip
-        Dim dic_execution = cms.Items.Add(My.Resources.mes_0101)
-        Dim dic_execution_all = cms.Items.Add(My.Resources.mes_0102)
-        Dim render_all = cms.Items.Add(My.Resources.mes_0103)
-        Dim NewSlideOutput = cms.Items.Add(My.Resources.mes_0113)
-        Dim NewSlideOutput_mi = CType(NewSlideOutput, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0114)
-        CType(NewSlideOutput_mi, ToolStripMenuItem).Checked = My.Settings.訳文を新規スライドに出力
-        AddHandler CType(dic_execution, ToolStripMenuItem).Click, AddressOf 翻訳_選択中のスライド
-        AddHandler CType(dic_execution_all, ToolStripMenuItem).Click, AddressOf 翻訳_全スライド
-        AddHandler CType(render_all, ToolStripMenuItem).Click, AddressOf ModulePP.削除_翻訳_全スライド
+        Dim translate_selected = cms.Items.Add(My.Resources.mes_0101)
+        Dim translate_all = cms.Items.Add(My.Resources.mes_0102)
+        Dim delete_translated = cms.Items.Add(My.Resources.mes_0103)
+        Dim output_setting = cms.Items.Add(My.Resources.mes_0113)
+        Dim new_slide_output_mi = CType(output_setting, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0114)
+        CType(new_slide_output_mi, ToolStripMenuItem).Checked = My.Settings.訳文を新規スライドに出力
+        AddHandler CType(translate_selected, ToolStripMenuItem).Click, AddressOf 翻訳_選択中のスライド
+        AddHandler CType(translate_all, ToolStripMenuItem).Click, AddressOf 翻訳_全スライド
+        AddHandler CType(delete_translated, ToolStripMenuItem).Click, AddressOf ModulePP.削除_翻訳_全スライド
         ' The check mark is read from the setting each time the menu is built, so the toggle shows
         ' on the next open.
-        AddHandler CType(NewSlideOutput_mi, ToolStripMenuItem).Click, Sub() My.Settings.訳文を新規スライドに出力 = Not My.Settings.訳文を新規スライドに出力
+        AddHandler CType(new_slide_output_mi, ToolStripMenuItem).Click, Sub() My.Settings.訳文を新規スライドに出力 = Not My.Settings.訳文を新規スライドに出力
 
         cms.Show(show_point)
     End Sub
@@ -277,16 +276,16 @@ Public Class RibbonTexTra
         Dim pp_output_translate = CType(pp_output, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0107)
         AddHandler CType(pp_output_translate, ToolStripMenuItem).Click, AddressOf output_trans_pp
 
-        Dim page_number_text = cms.Items.Add(My.Resources.mes_0108)
-        Dim text_origin = CType(page_number_text, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0033)
-        Dim text_translation = CType(page_number_text, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0034)
-        Dim text_origin_translation = CType(page_number_text, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0035)
+        Dim text_output = cms.Items.Add(My.Resources.mes_0108)
+        Dim text_origin = CType(text_output, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0033)
+        Dim text_translation = CType(text_output, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0034)
+        Dim text_origin_translation = CType(text_output, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0035)
 
         AddHandler CType(text_origin, ToolStripMenuItem).Click, AddressOf output_trans_text
         AddHandler CType(text_translation, ToolStripMenuItem).Click, AddressOf output_trans_text
         AddHandler CType(text_origin_translation, ToolStripMenuItem).Click, AddressOf output_trans_text
 
-        Dim page_number_mi = CType(page_number_text, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0109)
+        Dim page_number_mi = CType(text_output, ToolStripMenuItem).DropDownItems.Add(My.Resources.mes_0109)
 
         Dim page_number_checked = My.Settings.ページ番号を入れる
         CType(page_number_mi, ToolStripMenuItem).Checked = page_number_checked
@@ -304,10 +303,10 @@ Public Class RibbonTexTra
     ''' The item is found by comparing its caption with the resource strings, so mes_0033, mes_0034
     ''' and mes_0035 must differ. Any other caption falls back to the source text.
     ''' </summary>
-    Private Sub output_trans_text(sendermi As ToolStripMenuItem, emi As EventArgs)
+    Private Sub output_trans_text(sender As ToolStripMenuItem, e As EventArgs)
 
         Dim target = 出力対象.原文
-        Select Case sendermi.Text
+        Select Case sender.Text
             Case My.Resources.mes_0034
                 target = 出力対象.訳文
             Case My.Resources.mes_0035
@@ -323,9 +322,9 @@ Public Class RibbonTexTra
     End Sub
 
     'PP出力
-    Private Sub output_trans_pp(sendermi As ToolStripMenuItem, emi As EventArgs)
+    Private Sub output_trans_pp(sender As ToolStripMenuItem, e As EventArgs)
         ' Any caption other than mes_0106 exports the translated text.
-        Dim target = If(sendermi.Text = My.Resources.mes_0106, 出力対象.原文, 出力対象.訳文)
+        Dim target = If(sender.Text = My.Resources.mes_0106, 出力対象.原文, 出力対象.訳文)
         output_対訳_to_PP(target)
     End Sub
 
@@ -343,8 +342,6 @@ Public Class RibbonTexTra
 
         If DialogResult.OK = sfd.ShowDialog() Then
             write_path = sfd.FileName
-
-            sfd = Nothing
 
             Dim list_output As New List(Of List(Of String))
 
