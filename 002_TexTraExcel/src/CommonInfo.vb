@@ -17,10 +17,10 @@ Module CommonInfo
     Public Function is_online(Optional ByRef res_bean As ServerAccessor.APIResponseBean = Nothing) As Boolean
         ' Any exception counts as offline. res_bean is set only if the call itself returns.
         Try
-            Dim model_to As New ModuleBean.SearchDicInfo
-            model_to.language_source = ModuleConstants.Language.en
-            model_to.language_target = ModuleConstants.Language.ja
-            res_bean = ServerAccessor.search_dic_term(model_to)
+            Dim search_info As New ModuleBean.SearchDicInfo
+            search_info.language_source = ModuleConstants.Language.en
+            search_info.language_target = ModuleConstants.Language.ja
+            res_bean = ServerAccessor.search_dic_term(search_info)
             Return Not res_bean.is_error
         Catch ex As Exception
             Return False
@@ -57,10 +57,10 @@ Module CommonInfo
         '使わない辞書の状態を取得
         Dim dic_word_dont_use As String = My.Settings.dic_word_dont_use
 
-        Dim model_ss As New ModuleBean.SearchDicInfo
-        model_ss.language_source = lang_org
-        model_ss.language_target = lang_trans
-        response_bean = ServerAccessor.search_dic_term(model_ss)
+        Dim search_info As New ModuleBean.SearchDicInfo
+        search_info.language_source = lang_org
+        search_info.language_target = lang_trans
+        response_bean = ServerAccessor.search_dic_term(search_info)
 
         ' On a server error an empty list is returned and the cache is left unchanged.
         If response_bean.is_error Then
@@ -69,21 +69,21 @@ Module CommonInfo
 
         Dim value As List(Of ModuleBean.TermDicInfo) = response_bean.value
 
-        Dim list_id_taiyaku As New List(Of String)
+        Dim list_id_dont_use As New List(Of String)
 
-        Dim dic_h As List(Of String()) = ModuleText.get_tsv_unescaped(dic_word_dont_use)
+        Dim rows_dont_use As List(Of String()) = ModuleText.get_tsv_unescaped(dic_word_dont_use)
         Dim lang_cd_org As String = ModuleConstants.get_lang_cd(lang_org)
         Dim lang_cd_trans As String = ModuleConstants.get_lang_cd(lang_trans)
-        For Each dic_row As String() In dic_h
+        For Each dic_row As String() In rows_dont_use
             ' Each row of the off list must hold at least three fields: source language code,
             ' target language code, dictionary id. A shorter row throws here.
             If dic_row(0) = lang_cd_org AndAlso dic_row(1) = lang_cd_trans Then
-                list_id_taiyaku.Add(dic_row(2))
+                list_id_dont_use.Add(dic_row(2))
             End If
         Next
 
         For Each te_dic As ModuleBean.TermDicInfo In value
-            If Not list_id_taiyaku.Contains(te_dic.id) Then
+            If Not list_id_dont_use.Contains(te_dic.id) Then
                 result.Add(te_dic)
             End If
         Next
@@ -132,21 +132,21 @@ Module CommonInfo
 
         Dim result As New List(Of ModuleBean.TaiyakuDicInfo)
 
-        Dim list_id_taiyaku As New List(Of String)
+        Dim list_id_dont_use As New List(Of String)
 
-        Dim dic_h As List(Of String()) = ModuleText.get_tsv_unescaped(dic_taiyaku_dont_use)
+        Dim rows_dont_use As List(Of String()) = ModuleText.get_tsv_unescaped(dic_taiyaku_dont_use)
         Dim lang_cd_org As String = ModuleConstants.get_lang_cd(lang_org)
         Dim lang_cd_trans As String = ModuleConstants.get_lang_cd(lang_trans)
-        For Each dic_row As String() In dic_h
+        For Each dic_row As String() In rows_dont_use
             If dic_row(0) = lang_cd_org AndAlso dic_row(1) = lang_cd_trans Then
-                list_id_taiyaku.Add(dic_row(2))
+                list_id_dont_use.Add(dic_row(2))
             End If
         Next
 
-        Dim model_to As New ModuleBean.SearchTaiyakuDicInfo
-        model_to.language_source = lang_org
-        model_to.language_target = lang_trans
-        resp_bean = ServerAccessor.search_dic_taiyaku(model_to)
+        Dim search_info As New ModuleBean.SearchTaiyakuDicInfo
+        search_info.language_source = lang_org
+        search_info.language_target = lang_trans
+        resp_bean = ServerAccessor.search_dic_taiyaku(search_info)
         Dim value As List(Of ModuleBean.TaiyakuDicInfo) = resp_bean.value
 
         '使用する辞書を決定します。
@@ -156,7 +156,7 @@ Module CommonInfo
             Return result
         End If
         For Each taiyaku_dic As TaiyakuDicInfo In value
-            If Not list_id_taiyaku.Contains(taiyaku_dic.id) Then
+            If Not list_id_dont_use.Contains(taiyaku_dic.id) Then
                 result.Add(taiyaku_dic)
             End If
         Next
@@ -188,13 +188,10 @@ Module CommonInfo
             End If
 
             '   ※Excel/Wordを起動する
-            Dim app As Object
-            app = CreateObject(arr_check_obj(i))
+            Dim app As Object = CreateObject(arr_check_obj(i))
 
             'バージョン情報の取得例
-            Dim intMajorVersion As Integer
-
-            intMajorVersion = app.Version
+            Dim intMajorVersion As Integer = app.Version
 
             ' The instance created just above is closed and released, so no extra application
             ' process stays open after the check.

@@ -289,32 +289,32 @@ Public Class FormAPI設定
         ' 外部設定ファイルを読込
         Using sr As System.IO.StreamReader = New System.IO.StreamReader(path_property)
             Do While Not sr.EndOfStream
-                Dim READ_DATA As String = sr.ReadLine()
+                Dim line As String = sr.ReadLine()
 
                 For Each key As String In P_KEYS
                     ' Two line formats are accepted, "KEY<tab>value" and "KEY = value". The
                     ' separator after the key stops NAME from matching a longer key name. A key
                     ' repeated later in the file overwrites the earlier value.
-                    Dim m As System.Text.RegularExpressions.Match = New System.Text.RegularExpressions.Regex("^" & key & "\t(.*)").Match(READ_DATA)
+                    Dim m As System.Text.RegularExpressions.Match = New System.Text.RegularExpressions.Regex("^" & key & "\t(.*)").Match(line)
                     If m.Success Then
                         dic(key) = m.Groups(1).Value
                         ' Stop trying other keys once one matches this line; unmatched lines are
                         ' ignored.
-                        GoTo CONTINUE_READ_DATA
+                        GoTo NEXT_LINE
                     End If
 
-                    m = New System.Text.RegularExpressions.Regex("^" & key & " = (.*)").Match(READ_DATA)
+                    m = New System.Text.RegularExpressions.Regex("^" & key & " = (.*)").Match(line)
                     If m.Success Then
                         dic(key) = m.Groups(1).Value
-                        GoTo CONTINUE_READ_DATA
+                        GoTo NEXT_LINE
                     End If
                 Next
-CONTINUE_READ_DATA:
+NEXT_LINE:
             Loop
         End Using
 
         ' 設定ファイルによっては暗号化されてる場合がある
-        Dim _dec As Func(Of String, Boolean, String) = _
+        Dim decrypt_if As Func(Of String, Boolean, String) = _
             Function(str As String, do_dec As Boolean) As String
                 If do_dec Then
                     Return decrypt(str)
@@ -332,35 +332,35 @@ CONTINUE_READ_DATA:
             ' The settings hold encrypted values (set_settings), so each plain value is encrypted
             ' again; the screen password stays the hash the file holds.
             If dic.ContainsKey(P_NAME) Then
-                .API_USER = encrypt(_dec(dic(P_NAME), need_dec))
+                .API_USER = encrypt(decrypt_if(dic(P_NAME), need_dec))
             End If
             If dic.ContainsKey(P_KEY) Then
-                .API_KEY = encrypt(_dec(dic(P_KEY), need_dec))
+                .API_KEY = encrypt(decrypt_if(dic(P_KEY), need_dec))
             End If
             If dic.ContainsKey(P_SECRET) Then
-                .API_SECRET = encrypt(_dec(dic(P_SECRET), need_dec))
+                .API_SECRET = encrypt(decrypt_if(dic(P_SECRET), need_dec))
             End If
             If dic.ContainsKey(P_ServerURL) Then
-                .API_server_URL = encrypt(_dec(dic(P_ServerURL), need_dec))
+                .API_server_URL = encrypt(decrypt_if(dic(P_ServerURL), need_dec))
             End If
             If dic.ContainsKey(P_PROT) Then
-                .API_protocol = encrypt(_dec(dic(P_PROT), need_dec))
+                .API_protocol = encrypt(decrypt_if(dic(P_PROT), need_dec))
             End If
             If dic.ContainsKey(P_PURL) Then
-                .proxy = encrypt(_dec(dic(P_PURL), need_dec))
+                .proxy = encrypt(decrypt_if(dic(P_PURL), need_dec))
             End If
             If dic.ContainsKey(P_PPort) Then
-                .proxy_port = encrypt(_dec(dic(P_PPort), need_dec))
+                .proxy_port = encrypt(decrypt_if(dic(P_PPort), need_dec))
             End If
             If dic.ContainsKey(P_PID) Then
-                .proxy_id = encrypt(_dec(dic(P_PID), need_dec))
+                .proxy_id = encrypt(decrypt_if(dic(P_PID), need_dec))
             End If
             If dic.ContainsKey(P_PPass) Then
-                .proxy_password = encrypt(_dec(dic(P_PPass), need_dec))
+                .proxy_password = encrypt(decrypt_if(dic(P_PPass), need_dec))
             End If
 
             If dic.ContainsKey(P_Param1) Then
-                .API画面パスワード = _dec(dic(P_Param1), need_dec)
+                .API画面パスワード = decrypt_if(dic(P_Param1), need_dec)
             End If
 
             .Save()
@@ -386,16 +386,16 @@ CONTINUE_READ_DATA:
 
         'ダイアログを表示する
         If fd.ShowDialog() = DialogResult.OK Then
-            Dim wk As List(Of String()) = New List(Of String())()
+            Dim rows As List(Of String()) = New List(Of String())()
             ' Exports the values in the boxes, which may differ from the saved settings.
-            wk.Add({P_NAME, enc(TextBoxUserName.Text)})
-            wk.Add({P_KEY, enc(TextBoxKey.Text)})
-            wk.Add({P_SECRET, enc(TextBoxSecret.Text)})
-            wk.Add({P_PROT, enc(ComboBoxProtocol.Text)})
-            wk.Add({P_ServerURL, enc(TextBoxServerURL.Text)})
-            wk.Add({P_PURL, enc(TextBoxProxyURL.Text)})
-            wk.Add({P_PPort, enc(TextBoxProxyPort.Text)})
-            wk.Add({P_PID, enc(TextBoxProxyID.Text)})
+            rows.Add({P_NAME, enc(TextBoxUserName.Text)})
+            rows.Add({P_KEY, enc(TextBoxKey.Text)})
+            rows.Add({P_SECRET, enc(TextBoxSecret.Text)})
+            rows.Add({P_PROT, enc(ComboBoxProtocol.Text)})
+            rows.Add({P_ServerURL, enc(TextBoxServerURL.Text)})
+            rows.Add({P_PURL, enc(TextBoxProxyURL.Text)})
+            rows.Add({P_PPort, enc(TextBoxProxyPort.Text)})
+            rows.Add({P_PID, enc(TextBoxProxyID.Text)})
             Dim pass As String = TextBoxProxyPassword.Text
             ' The stored value is already encrypted, so it is written as is; only a retyped
             ' password goes through enc.
@@ -404,13 +404,13 @@ CONTINUE_READ_DATA:
             Else
                 pass = enc(pass)
             End If
-            wk.Add({P_PPass, pass})
+            rows.Add({P_PPass, pass})
             ' Always written, so a file exported here is always decrypted on import.
-            wk.Add({P_Param1, enc(My.Settings.API画面パスワード)})
+            rows.Add({P_Param1, enc(My.Settings.API画面パスワード)})
 
             ' 書込
             Using sw As System.IO.StreamWriter = New System.IO.StreamWriter(fd.FileName)
-                sw.Write(create_TSV(wk, False))
+                sw.Write(create_TSV(rows, False))
             End Using
 
             MsgBox(My.Resources.mes_0036, vbInformation)

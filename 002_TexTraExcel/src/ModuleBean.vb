@@ -1494,7 +1494,7 @@ Public Module ModuleBean
         ''' <summary>
         ''' 全件を文字列にする
         ''' </summary>
-        Public Shared Function seriralize(search_site_infos As List(Of SearchSiteInfo)) As String
+        Public Shared Function serialize(search_site_infos As List(Of SearchSiteInfo)) As String
             Dim new_list As New List(Of String)
             For Each info_site In search_site_infos
                 ' Fields are joined with "," and records with ";" without escaping, so no value

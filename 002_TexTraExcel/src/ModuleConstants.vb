@@ -100,7 +100,7 @@ Public Module ModuleConstants
     ''' <param name="lang"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function get_delimiter(lang As Language)
+    Public Function get_delimiter(lang As Language) As String
         If need_space_like_english(lang) Then
             Return " "
         End If
@@ -137,17 +137,17 @@ Public Module ModuleConstants
         If String.IsNullOrWhiteSpace(lang_cd) Then
             Return Language.none '_none_val
         End If
-        Dim reg_val As String = lang_cd.ToLower()
-        If reg_val.IndexOf("zh-") = 0 Then
-            reg_val = Replace(reg_val, "zh-", "")
+        Dim lang_name As String = lang_cd.ToLower()
+        If lang_name.IndexOf("zh-") = 0 Then
+            lang_name = Replace(lang_name, "zh-", "")
         End If
-        Dim part As String() = Split(reg_val, "-")
+        Dim part As String() = Split(lang_name, "-")
         If part.Count() = 2 Then
-            reg_val = part(0) & "_" & part(1).ToUpper()
+            lang_name = part(0) & "_" & part(1).ToUpper()
         End If
 
         Dim lang As Language = Language.none
-        If Not [Enum].TryParse(reg_val, lang) Then
+        If Not [Enum].TryParse(lang_name, lang) Then
             Return Language.none
         End If
         Return lang

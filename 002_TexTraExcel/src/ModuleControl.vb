@@ -131,7 +131,7 @@ Public Module ModuleControl
 
                 ''While the grid is editing, a value set to the current cell is cancelled.
                 ''Clear the current cell and restore it after all cells are set.
-                Dim tmp As DataGridViewCell = grid.CurrentCell
+                Dim current_cell As DataGridViewCell = grid.CurrentCell
                 grid.CurrentCell = Nothing
 
                 For Each row As DataGridViewRow In grid.Rows
@@ -143,15 +143,15 @@ Public Module ModuleControl
                     End If
                 Next
 
-                grid.CurrentCell = tmp
+                grid.CurrentCell = current_cell
             Else
-                Dim lan_cell As DataGridViewCheckBoxCell = grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
-                If lan_cell.ReadOnly = False Then
-                    Dim not_chk As Boolean = False
+                Dim check_cell As DataGridViewCheckBoxCell = grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
+                If check_cell.ReadOnly = False Then
+                    Dim checked As Boolean = False
                     ' Any value that does not parse as Boolean, including Nothing, is treated as
                     ' unchecked, so the click sets it to True.
-                    Boolean.TryParse(lan_cell.Value, not_chk)
-                    set_clicked_check_value(grid, lan_cell, Not not_chk)
+                    Boolean.TryParse(check_cell.Value, checked)
+                    set_clicked_check_value(grid, check_cell, Not checked)
                 End If
             End If
         End If
@@ -240,8 +240,7 @@ Public Module ModuleControl
             If Not .ReadOnly AndAlso .Enabled AndAlso e.KeyData = (Keys.V Or Keys.Control) Then
                 e.Handled = True
 
-                Dim s As String = Clipboard.GetText
-                .SelectedText = s
+                .SelectedText = Clipboard.GetText
             End If
         End With
     End Sub
@@ -258,26 +257,26 @@ Public Module ModuleControl
 
         With tb
             ' 現在の行から line行下に移動した行を求める
-            Dim lin As Integer = .GetLineFromCharIndex(index) + line
+            Dim target_line As Integer = .GetLineFromCharIndex(index) + line
             ''全体の行数を得る
             Dim last_line As Integer = .Lines.Count
 
             ''行を範囲内に収める
-            If last_line <= lin Then
-                lin = last_line - 1
+            If last_line <= target_line Then
+                target_line = last_line - 1
             End If
-            If lin < 0 Then
-                lin = 0
+            If target_line < 0 Then
+                target_line = 0
             End If
 
             ' 移動先の行の先頭のインデックスを取得する
-            Dim scroll_pos_on_lin As Integer = .GetFirstCharIndexFromLine(lin)
+            Dim scroll_pos_on_line As Integer = .GetFirstCharIndexFromLine(target_line)
 
             ' Selecting the target line scrolls it into view. The final Select puts the caret back
             ' at index, so only the scroll position changes.
             .Select(index, 0)
             ' 移動先の行へ移動して表示させる
-            .Select(scroll_pos_on_lin, 0)
+            .Select(scroll_pos_on_line, 0)
             ' 元の位置へもどす
             .Select(index, 0)
         End With
@@ -484,19 +483,19 @@ Public Module ModuleControl
                         lst_grid.Add(ctrl)
                     Next
                     If is_empty(lst_grid) = False Then
-                        Dim focued_grid As DataGridView = Nothing
-                        ''foucedがnothingもあり。
+                        Dim focused_grid As DataGridView = Nothing
+                        ''focused_gridがnothingもあり。
                         For Each ctrl As Control In lst_grid
                             If ctrl.Focused Then
-                                focued_grid = ctrl
+                                focused_grid = ctrl
                             End If
                         Next
 
                         ''２週にして移動先を循環
                         lst_grid.AddRange(lst_grid)
 
-                        Dim index_grid As Integer = If(IsNothing(focued_grid) = False,
-                                                        (lst_grid.IndexOf(focued_grid) + 1),
+                        Dim index_grid As Integer = If(IsNothing(focused_grid) = False,
+                                                        (lst_grid.IndexOf(focused_grid) + 1),
                                                         0)
                         Dim move_to_grid As DataGridView = lst_grid(index_grid)
                         If move_to_grid.Focused = False Then ''by cancel leave event

@@ -73,16 +73,16 @@ Module ModuleHelp
 
             ' ExtractToDirectory throws if a target file already exists. The folder was just
             ' recreated empty, so no file can collide.
-            ZipFile.ExtractToDirectory(path_src & Convert.ToString("manual.zip"), path_help_dir)
+            ZipFile.ExtractToDirectory(path_src & "manual.zip", path_help_dir)
 
             ' help_map.txt はフォルダ直下に配置します。
             File.Copy(path_src & "help_map.txt", path_help_map)
 
             ' 正常に処理が終了したのでバージョンファイルを上書きします。
-            Using bw = New StreamWriter(path_ver)
+            Using wr = New StreamWriter(path_ver)
                 ' ver.txt is written last. If extraction or the copy fails, no matching version is
                 ' stored and the next call extracts again.
-                bw.Write(version)
+                wr.Write(version)
             End Using
         End If
         open_ヘルプ_on_browser(key, path_help_dir, path_help_map)
@@ -266,7 +266,7 @@ Module ModuleHelp
     ''' html 内に記述されている URL 取得用ハッシュを用意します。
     ''' </summary>
     ''' <param name="path_dir_help">ヘルプの入ったフォルダ名</param>
-    Private Sub ready_url_table(path_dir_help As String)
+    Private Sub ready_url_table(path_help_map As String)
         ' url 取得用ハッシュ
         If (Not IsNothing(_table_url) AndAlso _table_url.Count > 0) Then
             ' Loaded once a map has been read. Later calls reuse it whatever path they pass.
@@ -277,13 +277,13 @@ Module ModuleHelp
         _table_help_info = New Dictionary(Of String, String())()
 
         ' help_map が存在するかチェック
-        If (Not File.Exists(path_dir_help)) Then
+        If (Not File.Exists(path_help_map)) Then
             ' A missing map leaves both tables empty but not Nothing, so loading is retried on the
             ' next call, once the manual may have been extracted.
             Exit Sub
         End If
 
-        Dim lines = ModuleText.get_tsv(path_dir_help)
+        Dim lines = ModuleText.get_tsv(path_help_map)
         For Each line In lines
             Try
                 ' A row with fewer than two columns throws and is skipped by the empty Catch. For

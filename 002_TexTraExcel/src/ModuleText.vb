@@ -177,8 +177,8 @@ Module ModuleText
         Dim buff_line As New System.Text.StringBuilder()
         Dim i As Integer
         Dim str As String
-        Dim lengthS As Integer
-        Dim lengthE As Integer
+        Dim quote_count_start As Integer
+        Dim quote_count_end As Integer
 
         ' \n で割ってリストにします。
         ' 前提として、タブで区切られたデータがエスケープされていない\nで区切られて並んでいますが
@@ -198,15 +198,15 @@ Module ModuleText
 
             ' 行頭のダブルクオーテーションの連続を取得。奇数個でない場合は閉じられていないとみなし次の行を読む。
             ' The start is that of the row's first line, which may be an earlier one.
-            lengthS = Regex.Match(buff_line.ToString(), "^""+").Length
+            quote_count_start = Regex.Match(buff_line.ToString(), "^""+").Length
 
             ' 行末のダブルクオーテーションの連続を取得。奇数個でない場合は閉じられていないとみなし次の行を読む。
-            lengthE = Regex.Match(str, """+$").Length
+            quote_count_end = Regex.Match(str, """+$").Length
 
             ' Only a row that starts and ends with an odd-length run of quotes is parsed. Until it
             ' ends so, the next line is read into it.
-            If (lengthS Mod 2) <> 1 OrElse
-               (lengthE Mod 2) <> 1 Then
+            If (quote_count_start Mod 2) <> 1 OrElse
+               (quote_count_end Mod 2) <> 1 Then
 
                 ' 最後が閉じられていない場合、この行はすべて読んでいないことを意味します。
                 buff_line.Append(vbCrLf)
@@ -287,9 +287,9 @@ Module ModuleText
     ''' <returns>正常に終了した場合はTrueを返します。</returns>
     Public Function output_tsv(path_save As String, list_datas As List(Of List(Of String))) As Boolean
         Try
-            Dim list As New IO.StreamWriter(path_save, False, System.Text.Encoding.UTF8)
-            list.Write(create_TSV(list_datas, True))
-            list.Close()
+            Dim writer As New IO.StreamWriter(path_save, False, System.Text.Encoding.UTF8)
+            writer.Write(create_TSV(list_datas, True))
+            writer.Close()
 
         Catch ex As Exception
             ' Failure is reported by a message box and a False result, never by an exception.
@@ -346,11 +346,11 @@ Module ModuleText
             Return Language.none
         End If
 
-        Dim dialog_font_arial As New RichTextBox()
+        Dim rtb_probe As New RichTextBox()
 
         Dim dict_language As New Dictionary(Of Language, Integer)()
 
-        With dialog_font_arial
+        With rtb_probe
             ' The upper bound is inclusive: length 5 checks indexes 0 to 4, and length 2000 checks
             ' 1001 characters (0 to 1000).
             For cnt As Integer = 0 To If(1000 < txt.Length, 1000, txt.Length - 1)
@@ -365,7 +365,7 @@ Module ModuleText
                     Continue For
                 End If
 
-                dialog_font_arial.Clear()
+                rtb_probe.Clear()
                 ' The character is entered in Arial. The font name read back shows what the
                 ' control used to draw it. A name not listed below counts as none.
                 .Font = New Font("Arial", 1)
@@ -432,8 +432,8 @@ Module ModuleText
 
         ' 日本語が最も多い場合は日本語とみなす。
         Dim cnt_ja As Integer = If(dict_language.Keys.Contains(Language.ja), dict_language(Language.ja), 0)
-        Dim cnt_non As Integer = If(dict_language.Keys.Contains(Language.none), dict_language(Language.none), 0)
-        If (cnt_ja > cnt_non) Then
+        Dim cnt_none As Integer = If(dict_language.Keys.Contains(Language.none), dict_language(Language.none), 0)
+        If (cnt_ja > cnt_none) Then
             Return Language.ja
         End If
 
@@ -450,12 +450,12 @@ Module ModuleText
     ''' <param name="str">変換する文字列</param>
     ''' <returns>変換後の文字列</returns>
     Public Function get_hash(str As String, Optional cnt As Integer = 10) As String
-        Dim c As New Security.Cryptography.SHA256CryptoServiceProvider()
+        Dim sha256 As New Security.Cryptography.SHA256CryptoServiceProvider()
         Dim byte_str As Byte() = Encoding.UTF8.GetBytes(str)
-        Dim bsAns As Byte() = c.ComputeHash(byte_str)
-        c.Clear()
+        Dim hash_bytes As Byte() = sha256.ComputeHash(byte_str)
+        sha256.Clear()
         Dim result As New StringBuilder()
-        For Each b As Byte In bsAns
+        For Each b As Byte In hash_bytes
             ' "X" does not pad: byte 0x0A gives "A". Output length varies, and a different format
             ' would change every stored hash.
             result.Append(b.ToString("X"))
@@ -501,12 +501,12 @@ Module ModuleText
 
         ' The result is always exactly str.Length characters, because the call writes into this
         ' pre-sized buffer.
-        Dim dist As String = New String(" "c, str.Length)
+        Dim dest As String = New String(" "c, str.Length)
         Dim flag As Integer = If(to_hantai, LCMAP_TRADITIONAL_CHINESE, LCMAP_SIMPLIFIED_CHINESE)
 
-        LCMapString(LOCALE_SYSTEM_DEFAULT, flag, str, str.Length, dist, dist.Length)
+        LCMapString(LOCALE_SYSTEM_DEFAULT, flag, str, str.Length, dest, dest.Length)
 
-        Return dist
+        Return dest
 
     End Function
 

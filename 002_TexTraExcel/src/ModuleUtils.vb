@@ -176,10 +176,10 @@ Module ModuleUtils
             Dim val As String = i.ToString()
             ' Pads to four digits: 5 gives "0005", 12 gives "0012". Values above 9999 keep only
             ' their last four digits.
-            val = (Convert.ToString("0000") & val).Substring(val.Length, 4)
+            val = ("0000" & val).Substring(val.Length, 4)
             ' Each integer names another resource message, and that message's text is what gets
             ' inserted.
-            list.Add(My.Resources.ResourceManager.GetString(Convert.ToString("mes_") & val))
+            list.Add(My.Resources.ResourceManager.GetString("mes_" & val))
         Next
         Return ModuleUtils.get_message(code, list.ToArray())
     End Function
@@ -191,8 +191,8 @@ Module ModuleUtils
     ''' <param name="args">プレースホルダに挿入する値</param>
     Public Function get_message(code As Integer, ParamArray args As String()) As String
         Dim val As String = code.ToString()
-        val = (Convert.ToString("0000") & val).Substring(val.Length, 4)
-        Dim ans As String = My.Resources.ResourceManager.GetString(Convert.ToString("mes_") & val)
+        val = ("0000" & val).Substring(val.Length, 4)
+        Dim ans As String = My.Resources.ResourceManager.GetString("mes_" & val)
         ' An unknown code gives "", not Nothing.
         If (String.IsNullOrWhiteSpace(ans)) Then
             Return ""
@@ -214,14 +214,13 @@ Module ModuleUtils
     '(対象となる文字に該当する日本語が存在しない場合のみエラーになるので、
     ' 特に該当する変換対象がない場合は StrConv を使わないことでとりあえず対応)
     Public Function StrConv(str As String, conv As VbStrConv) As String
-        Dim backup As Boolean = _dont_use_strconv
         Try
             ' Only Wide and Narrow are skipped after a failure. Other conversions are always
             ' attempted.
             If (conv = VbStrConv.Wide OrElse
                 conv = VbStrConv.Narrow) Then
 
-                If (backup) Then
+                If (_dont_use_strconv) Then
                     Return str
                 End If
             End If

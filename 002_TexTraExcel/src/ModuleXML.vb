@@ -91,17 +91,17 @@ Module ModuleXML
             ' catch below then leaves the property unchanged.
             Dim value As String = If(nodes.Count > 0, nodes(0).InnerText, "")
 
-            Dim b As Boolean = False
+            Dim is_implemented_tostring As Boolean = False
             Dim type As Type = pi.PropertyType
             ' enumは整数で保存されているので、その型で変換する
             If type.BaseType Is GetType(System.Enum) Then type = [Enum].GetUnderlyingType(type)
             For Each m As MethodInfo In type.GetMethods()
                 If m.Name = "ToString" AndAlso type.Name = m.DeclaringType.Name Then
-                    b = True : Exit For
+                    is_implemented_tostring = True : Exit For
                 End If
             Next
             Try
-                If b Then pi.SetValue(bean, Convert.ChangeType(value, type), Nothing)
+                If is_implemented_tostring Then pi.SetValue(bean, Convert.ChangeType(value, type), Nothing)
             Catch e As Exception
             End Try
         Next
@@ -180,11 +180,11 @@ Module ModuleXML
             Dim root_elm As XmlElement = xdoc.GetElementsByTagName(ModuleConstants.APPLICATION_NAME_CD & "Settings")(0)
             Dim type_my_settings As Type = GetType(My.MySettings)
             For Each elm As XmlElement In root_elm.ChildNodes
-                Dim x As PropertyInfo = type_my_settings.GetProperty(elm.Name)
-                If Not IsNothing(x) AndAlso _list_items_settings.Contains(elm.Name) Then
+                Dim prop As PropertyInfo = type_my_settings.GetProperty(elm.Name)
+                If Not IsNothing(prop) AndAlso _list_items_settings.Contains(elm.Name) Then
                     ' The attribute is always a String, so a non-string setting makes SetValue
                     ' throw; settings set before that stay in memory but are not saved.
-                    x.SetValue(My.Settings, elm.GetAttribute("value"), Nothing)
+                    prop.SetValue(My.Settings, elm.GetAttribute("value"), Nothing)
                 End If
             Next
             ' The restored values persist only once this Save succeeds.

@@ -135,7 +135,7 @@ Public Class RibbonTexTra
     End Sub
 
 
-    Private Sub Button仮翻訳文_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button翻訳.Click
+    Private Sub Button翻訳_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button翻訳.Click
         Dim rng As Excel.Range = get_selected_range()
         Dim rep As Boolean = Me.CheckBox訳文置換.Checked
         If IsNothing(rng) Then Return
@@ -167,7 +167,7 @@ Public Class RibbonTexTra
 
             Try
 
-#Region "tartget_count"
+#Region "target_count"
                 Dim target_count As Integer = 0
                 For Each cel As Excel.Range In rng.Cells
                     If is_target_cel(cel) Then
@@ -213,13 +213,13 @@ Public Class RibbonTexTra
                             strs.Add(trim(ati.text_translated))
                         Next
 
-                        Dim range_tmp As Excel.Range = Nothing
+                        Dim range_result As Excel.Range = Nothing
                         If Not rep Then
-                            range_tmp = worksheet.Cells(cel.Row, utrans_col_index)
+                            range_result = worksheet.Cells(cel.Row, utrans_col_index)
                         Else
-                            range_tmp = cel
+                            range_result = cel
                         End If
-                        range_tmp.Value = Join(strs.ToArray, get_delimiter(language_trans))
+                        range_result.Value = Join(strs.ToArray, get_delimiter(language_trans))
 
                         ok_count += 1
                         .title = Replace(text_base, "{cnt}", StrConv(ok_count, VbStrConv.Wide))
@@ -228,9 +228,9 @@ Public Class RibbonTexTra
                         f.progress = CInt(ok_count / target_count * 100)
 
                         If IsNothing(rng_trans_result) Then
-                            rng_trans_result = range_tmp
+                            rng_trans_result = range_result
                         Else
-                            rng_trans_result = APP_EXCEL.Union(rng_trans_result, range_tmp)
+                            rng_trans_result = APP_EXCEL.Union(rng_trans_result, range_result)
                         End If
 
                         ' Cancel is checked only after the current cell is written, so one request
@@ -318,7 +318,7 @@ Public Class RibbonTexTra
     End Sub
 
     Private Sub DropDownLang1_SelectionChanged(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles DropDownLang1.SelectionChanged, DropDownLang2.SelectionChanged
-        Dim lang1 As Integer = Me.DropDownLang1.SelectedItem.Tag
+        Dim lang1 As Language = Me.DropDownLang1.SelectedItem.Tag
         Dim lang2 As Language = Me.DropDownLang2.SelectedItem.Tag
 
         ' When both sides match, the other dropdown takes the value the changed side held before,
@@ -377,22 +377,22 @@ Public Class RibbonTexTra
         Dim location_popup As Point = System.Windows.Forms.Cursor.Position
         Dim myContextMenu As New ContextMenuStrip()
         With myContextMenu
-            Dim btnSiet As ToolStripMenuItem = .Items.Add(My.Resources.mes_0109)
-            Dim btnButsuri As ToolStripMenuItem = .Items.Add("QA")
-            Dim btnCustom As ToolStripMenuItem = .Items.Add(My.Resources.mes_0110)
+            Dim btnSite As ToolStripMenuItem = .Items.Add(My.Resources.mes_0109)
+            Dim btnQA As ToolStripMenuItem = .Items.Add("QA")
+            Dim btnUpdateHistory As ToolStripMenuItem = .Items.Add(My.Resources.mes_0110)
 
-            btnSiet.ToolTipText = My.Resources.mes_0025
-            btnButsuri.ToolTipText = My.Resources.mes_0027
+            btnSite.ToolTipText = My.Resources.mes_0025
+            btnQA.ToolTipText = My.Resources.mes_0027
 
-            AddHandler btnSiet.Click, Sub()
+            AddHandler btnSite.Click, Sub()
                                           Process.Start(Server_URL)
                                       End Sub
 
-            AddHandler btnButsuri.Click, Sub()
+            AddHandler btnQA.Click, Sub()
                                              Process.Start(Server_URL & "content/qa/")
                                          End Sub
 
-            AddHandler btnCustom.Click, Sub()
+            AddHandler btnUpdateHistory.Click, Sub()
                                             ' PATH_EXE must end with a separator, and Server_URL
                                             ' with a slash, for these concatenated paths to
                                             ' resolve.

@@ -45,8 +45,7 @@ Module ServerAccessor
         ' Backslashes are doubled first so the escapes added afterwards are not doubled again.
         ' CrLf is replaced before Lf so a pair becomes one "\n". A lone CR is left as is. For
         ' example, "a\b" followed by CrLf becomes "a\\b\n".
-        Dim ret As String = Replace(Replace(Replace(Replace(str, "\", "\\"), ControlChars.CrLf, "\n"), ControlChars.Lf, "\n"), ControlChars.Tab, "\t")
-        Return ret
+        Return Replace(Replace(Replace(Replace(str, "\", "\\"), ControlChars.CrLf, "\n"), ControlChars.Lf, "\n"), ControlChars.Tab, "\t")
     End Function
 
     ''' <summary>
@@ -344,8 +343,8 @@ Module ServerAccessor
             ' HttpConnection. The 30 seconds become 30000 ms, which is inside the accepted range.
             HttpConnection.InitializeConnection(30, proxy_type, bean.proxy, bean.proxy_port, bean.proxy_id, ModuleText.decrypt(bean.proxy_password))
 
-            Dim cn As New HttpConnection
-            cn.Initialize(bean.key, ModuleText.decrypt(My.Settings.API_SECRET), "", "", "")
+            Dim connection As New HttpConnection
+            connection.Initialize(bean.key, ModuleText.decrypt(My.Settings.API_SECRET), "", "", "")
 
             Dim params As Dictionary(Of String, String) = get_param_bean_web_client(bean, False)
 
@@ -360,7 +359,7 @@ Module ServerAccessor
             ' the body; the HTTP status returned by GetContent is not checked.
             Do
 
-                cn.GetContent("POST", New Uri(bean.url), params, content, Nothing)
+                connection.GetContent("POST", New Uri(bean.url), params, content, Nothing)
                 If is_right_xml(content) Then
                     Exit Do
                 End If
@@ -600,12 +599,12 @@ Module ServerAccessor
                 search_bean.pid = Join(ids.ToArray, ",")
             End If
 
-            Dim response_ As APIResponseBean = get_data_from_server(search_bean)
-            If response_.is_error Then
-                Return response_
+            Dim result_bean As APIResponseBean = get_data_from_server(search_bean)
+            If result_bean.is_error Then
+                Return result_bean
             End If
 
-            Dim ret_value As List(Of ModuleBean.LookUpDicResultInfo) = ModuleBean.LookUpDicInfo.convert_from_server_response(response_)
+            Dim ret_value As List(Of ModuleBean.LookUpDicResultInfo) = ModuleBean.LookUpDicInfo.convert_from_server_response(result_bean)
 
             '取得した情報に辞書の表示名を追加
             For Each l_result In ret_value
@@ -621,9 +620,9 @@ Module ServerAccessor
             Next
 
 
-            response_.value = ret_value
+            result_bean.value = ret_value
 
-            Return response_
+            Return result_bean
         Catch ex As Exception
             Return New APIResponseBean(ex)
 
@@ -674,13 +673,13 @@ Module ServerAccessor
             ' usable dictionaries.
             search_bean.pid = Join(ids.ToArray, ",")
 
-            Dim response_ As APIResponseBean = get_data_from_server(search_bean)
-            If response_.is_error Then
-                Return response_
+            Dim result_bean As APIResponseBean = get_data_from_server(search_bean)
+            If result_bean.is_error Then
+                Return result_bean
             End If
 
-            Dim ret_value As List(Of ModuleBean.TaiyakuInfo) = ModuleBean.SearchTaiyakuInfo.convert_from_server_response(response_)
-            response_.value = ret_value
+            Dim ret_value As List(Of ModuleBean.TaiyakuInfo) = ModuleBean.SearchTaiyakuInfo.convert_from_server_response(result_bean)
+            result_bean.value = ret_value
 
             '取得した情報に辞書の表示名を追加
             For Each l_result In ret_value
@@ -691,7 +690,7 @@ Module ServerAccessor
                 End If
             Next
 
-            Return response_
+            Return result_bean
 
         Catch ex As Exception
             Return New APIResponseBean(ex)

@@ -79,7 +79,7 @@ Public Class FormWeb検索設定
         ' This only updates the in-memory setting without calling My.Settings.Save(); the reload
         ' below also resets the baseline, so closing right after restoring the defaults raises no
         ' prompt.
-        My.Settings.WEB検索設定 = SearchSiteInfo.seriralize(LIST_DEFAULT_SEARCH_SITE)
+        My.Settings.WEB検索設定 = SearchSiteInfo.serialize(LIST_DEFAULT_SEARCH_SITE)
 
         Call Me.set_search_sites()
 
@@ -242,7 +242,7 @@ Public Class FormWeb検索設定
 
         ' This serialized text is compared with _last_保存設定, so reordering rows or editing any
         ' column counts as a change.
-        Return SearchSiteInfo.seriralize(_beanList)
+        Return SearchSiteInfo.serialize(_beanList)
 
     End Function
 

@@ -43,7 +43,7 @@ Module ModuleHelp
       Directory.CreateDirectory(dir_html)
 
       Dim path_dir_本体 As String = get_path_help_source()
-      ZipFile.ExtractToDirectory(path_dir_本体 & System.Convert.ToString("manual.zip"), dir_html)
+      ZipFile.ExtractToDirectory(path_dir_本体 & "manual.zip", dir_html)
 
       File.Copy(path_dir_本体 & "help_map.txt", path_help_map)
 

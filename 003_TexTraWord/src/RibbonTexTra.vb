@@ -541,7 +541,7 @@ Public Class RibbonTexTra
             Dim show_menu As Boolean = False
             ' An empty setting is filled with the serialized default site list, so later edits
             ' start from that list.
-            If String.IsNullOrEmpty(My.Settings.WEB検索設定) Then My.Settings.WEB検索設定 = SearchSiteInfo.seriralize(LIST_DEFAULT_SEARCH_SITE)
+            If String.IsNullOrEmpty(My.Settings.WEB検索設定) Then My.Settings.WEB検索設定 = SearchSiteInfo.serialize(LIST_DEFAULT_SEARCH_SITE)
             Dim no_selection As Boolean = String.IsNullOrWhiteSpace(ModuleWordDoc.get_range_selected(True).Text)
 
             '-- 場所 --
