@@ -473,9 +473,9 @@ Public Module ModuleControl
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub Form_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        Select Case CType(e.KeyCode, Keys)
+        Select Case e.KeyCode
             Case Keys.F2
-                If (CType(Control.ModifierKeys, Keys) And Keys.Shift) = Keys.Shift Then
+                If (Control.ModifierKeys And Keys.Shift) = Keys.Shift Then
                     Dim lst_grid As New List(Of DataGridView)
                     ' The type must match exactly, so classes derived from DataGridView are left
                     ' out of the cycle. The depth-first walk over Controls sets the cycle order.

@@ -1343,7 +1343,7 @@ Module ServerAccessor
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
 
             'プロキシの設定
-            DefaultTimeout = CInt(timeout) * 1000
+            DefaultTimeout = timeout * 1000
             Select Case proxyType
                 Case HttpConnection.ProxyType.None
                     proxy = Nothing

@@ -40,7 +40,7 @@ Class ComboBoxLanguage
     Public Property InitialSelectedLanguage As Language = Language.none
 
     ''' <summary>カレントインスタンスの表示言語が相手方言語なら相手方に表示言語を任せる</summary>
-    Dim _combobox_lang_pare As ComboBoxLanguage = Nothing
+    Dim _combobox_lang_pair As ComboBoxLanguage = Nothing
     Dim first_shown As Boolean = True
     Public Sub New()
         InitializeComponent() 'デザイナーが使用
@@ -74,9 +74,9 @@ Class ComboBoxLanguage
     ''' Pairing is set on both sides. Pairing again with another combo leaves the old partner still
     ''' pointing here.
     ''' </summary>
-    Public Sub set_combo_pare(combo_pare As ComboBoxLanguage)
-        _combobox_lang_pare = combo_pare
-        combo_pare._combobox_lang_pare = Me
+    Public Sub set_combo_pair(combo_pair As ComboBoxLanguage)
+        _combobox_lang_pair = combo_pair
+        combo_pair._combobox_lang_pair = Me
     End Sub
     Private Sub ComboBoxLanguage_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
 
@@ -121,14 +121,14 @@ Class ComboBoxLanguage
     End Property
 
     Private Sub ComboBoxLanguage_SelectedValueChanged(sender As Object, e As EventArgs) Handles Me.SelectedValueChanged
-        Dim c As ComboBoxLanguage = _combobox_lang_pare
+        Dim c As ComboBoxLanguage = _combobox_lang_pair
         If IsNothing(c) Then
             Return
         End If
 
         Dim my_lang As Language = SelectedLanguage
-        Dim pare_lang As Language = c.SelectedLanguage
-        If my_lang = pare_lang Then
+        Dim pair_lang As Language = c.SelectedLanguage
+        If my_lang = pair_lang Then
             ' On a clash the partner moves to en, or to ja when both are en. For example, both ja
             ' makes the partner en. The partner's own event then sees different languages and
             ' stops. If the partner lacks that language, both stay equal.

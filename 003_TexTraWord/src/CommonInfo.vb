@@ -94,12 +94,12 @@ Module CommonInfo
 
         ' The general dictionary is added after filtering, so the exclusion list never removes it.
         ' Its id is looked up by "source code-target code".
-        Dim ayc_cd_pair As String = ModuleConstants.get_lang_cd(lang_org) & "-" & ModuleConstants.get_lang_cd(lang_trans)
-        Dim map_ayc_汎用辞書 As Dictionary(Of String, String) = ModuleConstants.table_dic_汎用
-        If map_ayc_汎用辞書.ContainsKey(ayc_cd_pair) Then
+        Dim lang_pair_cd As String = ModuleConstants.get_lang_cd(lang_org) & "-" & ModuleConstants.get_lang_cd(lang_trans)
+        Dim map_汎用辞書 As Dictionary(Of String, String) = ModuleConstants.table_dic_汎用
+        If map_汎用辞書.ContainsKey(lang_pair_cd) Then
             Dim dic_common As New ModuleBean.TermDicInfo
             list_dic.Add(dic_common)
-            dic_common.id = map_ayc_汎用辞書(ayc_cd_pair)
+            dic_common.id = map_汎用辞書(lang_pair_cd)
             dic_common.source_language = lang_org
             dic_common.target_language = lang_trans
             dic_common.name = My.Resources.mes_0602

@@ -339,7 +339,7 @@ Public Class FormPDF読込み
     Private Function check_pdf_security(path_pdf As String) As Boolean
         '現在のカーソル。
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim proces As Process = New Process()
+        Dim process_pdf As Process = New Process()
 
         'ProcessStartInfoオブジェクトを作成する
         'ComSpec(cmd.exe)のパスを取得。
@@ -357,39 +357,39 @@ Public Class FormPDF読込み
         frm_progress.title = My.Resources.mes_1907
         frm_progress.add_log(My.Resources.mes_1908)
 
-        proces.StartInfo.FileName = com_spec
+        process_pdf.StartInfo.FileName = com_spec
 
         'UseShellExecuteをfalseにする
-        proces.StartInfo.UseShellExecute = False
+        process_pdf.StartInfo.UseShellExecute = False
 
         '標準出力をリダイレクトする始める
-        proces.StartInfo.RedirectStandardOutput = True
+        process_pdf.StartInfo.RedirectStandardOutput = True
         ' Standard input is redirected so that the commands and the final exit can be written to
         ' cmd.exe.
-        proces.StartInfo.RedirectStandardInput = True
+        process_pdf.StartInfo.RedirectStandardInput = True
         '' ウィンドウを表示しないようにする
-        proces.StartInfo.CreateNoWindow = True
+        process_pdf.StartInfo.CreateNoWindow = True
         'PDFのパスはコマンドに埋め込まず、環境変数で渡す。
-        proces.StartInfo.EnvironmentVariables("PDF_READER_INPUT") = path_pdf
+        process_pdf.StartInfo.EnvironmentVariables("PDF_READER_INPUT") = path_pdf
 
         Dim path_exe As String = ModuleConstants.PATH_EXE
         Dim output_file As String = (System.IO.Path.GetTempFileName() & ".txt")
 
         ' The handler must be attached before BeginOutputReadLine or the first lines would be
         ' missed.
-        AddHandler proces.OutputDataReceived, AddressOf p_OutputDataReceived_security_check
+        AddHandler process_pdf.OutputDataReceived, AddressOf p_OutputDataReceived_security_check
 
         'コマンドの出力を読み取る。
         _cmd_output.Clear()
 
-        proces.Start()
+        process_pdf.Start()
 
         ' The field is assigned after Start and before BeginOutputReadLine, so the output handler
         ' never sees the process from an earlier run.
-        _process_read_pdf = proces
-        proces.BeginOutputReadLine()
+        _process_read_pdf = process_pdf
+        process_pdf.BeginOutputReadLine()
 
-        Dim sw As StreamWriter = proces.StandardInput
+        Dim sw As StreamWriter = process_pdf.StandardInput
         If sw.BaseStream.CanWrite Then
             '拡張機能ができるjava処理を行う。
             sw.WriteLine("cd """ & path_exe & "PDFBox\""")
@@ -405,10 +405,10 @@ Public Class FormPDF読込み
         End If
 
         '終了を待ち合わせる。
-        proces.WaitForExit()
+        process_pdf.WaitForExit()
 
         'プロセスを閉じる。
-        proces.Close()
+        process_pdf.Close()
 
         'コマンドの出力を取得する。
         Dim cmd_output = _cmd_output.ToString()
@@ -446,18 +446,18 @@ Public Class FormPDF読込み
             ' The progress form is hidden so that the InputBox is not covered by it.
             frm_progress.hide_temporary()
             Dim result = InputBox(ModuleUtils.get_message(1911, page_count.ToString), "", page_start)
-            Dim MSG_ERR As String = My.Resources.mes_0034
+            Dim msg_err As String = My.Resources.mes_0034
             If String.IsNullOrWhiteSpace(result) Then
                 Return False
             End If
 
             Dim reg As Regex = New Regex("^\d+$")
             If Not reg.IsMatch(result) Then
-                MsgBox(MSG_ERR, MsgBoxStyle.Exclamation)
+                MsgBox(msg_err, MsgBoxStyle.Exclamation)
                 Return False
             End If
             If Not (1 <= result AndAlso result <= page_count) Then
-                MsgBox(MSG_ERR, MsgBoxStyle.Exclamation)
+                MsgBox(msg_err, MsgBoxStyle.Exclamation)
                 Return False
             End If
             ' From here on the import covers at most 100 pages, starting at the page the user
@@ -495,7 +495,7 @@ Public Class FormPDF読込み
     Private Function extract_from_pdf(path_pdf As String) As String
         '現在のカーソル。
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim proces As Process = New Process()
+        Dim process_pdf As Process = New Process()
 
         'ProcessStartInfoオブジェクトを作成する
         'ComSpec(cmd.exe)のパスを取得。
@@ -512,33 +512,33 @@ Public Class FormPDF読込み
         frm_progress.title = My.Resources.mes_1907
         frm_progress.add_log(My.Resources.mes_1912)
 
-        proces.StartInfo.FileName = com_spec
+        process_pdf.StartInfo.FileName = com_spec
 
         'UseShellExecuteをfalseにする
-        proces.StartInfo.UseShellExecute = False
+        process_pdf.StartInfo.UseShellExecute = False
 
         '標準出力をリダイレクトする始める
-        proces.StartInfo.RedirectStandardOutput = True
-        proces.StartInfo.RedirectStandardInput = True
+        process_pdf.StartInfo.RedirectStandardOutput = True
+        process_pdf.StartInfo.RedirectStandardInput = True
         '' ウィンドウを表示しないようにする
-        proces.StartInfo.CreateNoWindow = True
+        process_pdf.StartInfo.CreateNoWindow = True
         'PDFのパスはコマンドに埋め込まず、環境変数で渡す。
-        proces.StartInfo.EnvironmentVariables("PDF_READER_INPUT") = path_pdf
+        process_pdf.StartInfo.EnvironmentVariables("PDF_READER_INPUT") = path_pdf
 
         Dim path_exe As String = ModuleConstants.PATH_EXE
         Dim output_file As String = (System.IO.Path.GetTempFileName() & ".txt")
 
-        AddHandler proces.OutputDataReceived, AddressOf p_OutputDataReceived
+        AddHandler process_pdf.OutputDataReceived, AddressOf p_OutputDataReceived
 
         'コマンドの出力を読み取る。
         _cmd_output.Clear()
 
-        proces.Start()
+        process_pdf.Start()
 
-        _process_read_pdf = proces
-        proces.BeginOutputReadLine()
+        _process_read_pdf = process_pdf
+        process_pdf.BeginOutputReadLine()
 
-        Dim sw As StreamWriter = proces.StandardInput
+        Dim sw As StreamWriter = process_pdf.StandardInput
 
         Dim start_page As String = _pdf_page_start.ToString()
         Dim page_len As String = _pdf_page_len.ToString()
@@ -561,10 +561,10 @@ Public Class FormPDF読込み
         End If
 
         '終了を待ち合わせる。
-        proces.WaitForExit()
+        process_pdf.WaitForExit()
 
         'プロセスを閉じる。
-        proces.Close()
+        process_pdf.Close()
 
         'コマンドの出力を取得する。
         Dim cmd_output = _cmd_output.ToString()
@@ -1027,7 +1027,7 @@ Public Class FormPDF読込み
                     Return New RectangleDbl(left_min, top, right_max - left_min, bottom - top)
                 Else
                     Dim top_min As Double = Double.MaxValue
-                    Dim bottm_max As Double = Double.MinValue
+                    Dim bottom_max As Double = Double.MinValue
                     Dim left_total As Double = 0.0
                     Dim right_total As Double = 0.0
 
@@ -1039,8 +1039,8 @@ Public Class FormPDF読込み
                         If top_min > rect_one.Top Then
                             top_min = rect_one.Top
                         End If
-                        If bottm_max < rect_one.Bottom Then
-                            bottm_max = rect_one.Bottom
+                        If bottom_max < rect_one.Bottom Then
+                            bottom_max = rect_one.Bottom
                         End If
                         left_total += rect_one.Left
                         right_total += rect_one.Right
@@ -1048,7 +1048,7 @@ Public Class FormPDF読込み
                     Dim count As Integer = _list_text_info.Count()
                     Dim left As Double = left_total / count
                     Dim right As Double = right_total / count
-                    Return New RectangleDbl(left, top_min, right - left, bottm_max - top_min)
+                    Return New RectangleDbl(left, top_min, right - left, bottom_max - top_min)
                 End If
             End Get
         End Property

@@ -229,8 +229,8 @@ Module ModuleControl
                         ' is grid 0 again. IndexOf always finds the first copy.
                         ctrls.AddRange(ctrls)
                         ' If no grid has focus, focus goes to the first grid found.
-                        Dim control_forcus_on As DataGridView = ctrls.Item(If(Not IsNothing(current_active), ctrls.IndexOf(current_active) + 1, 0))
-                        If Not control_forcus_on.Focused Then control_forcus_on.Focus()
+                        Dim control_focus_on As DataGridView = ctrls.Item(If(Not IsNothing(current_active), ctrls.IndexOf(current_active) + 1, 0))
+                        If Not control_focus_on.Focused Then control_focus_on.Focus()
                     End If
                 End If
             Case Keys.F4
@@ -239,10 +239,10 @@ Module ModuleControl
         End Select
     End Sub
 
-    Private Function get_controls_by_type(typ As Type, cntner As Control) As List(Of Control)
+    Private Function get_controls_by_type(typ As Type, container As Control) As List(Of Control)
         Dim all_ctrls As New List(Of Control)
 
-        For Each ctrl As Control In cntner.Controls
+        For Each ctrl As Control In container.Controls
             ' This is an exact type match, so subclasses of DataGridView are not collected. The
             ' depth-first order here sets the order in which Shift+F2 cycles.
             If ctrl.GetType() = typ Then
@@ -394,21 +394,21 @@ Module ModuleControl
     End Sub
 
     Private Sub Controls_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
-        If e.KeyChar = Chr(13) Then
-            Dim cntner As Object = sender
+        If e.KeyChar = ControlChars.Cr Then
+            Dim container As Object = sender
             Dim perf_button As Button = Nothing
             ' The loop walks up the parents. The nearest Panel or Form that holds the marker wins,
             ' so a panel's button takes precedence over the form's. The search stops at the first
             ' Form.
             Do
-                cntner = cntner.Parent
-                If TypeOf cntner Is Panel OrElse TypeOf cntner Is Form Then
-                    If cntner.Controls.ContainsKey("perform_button_info") Then
-                        perf_button = cntner.Controls("perform_button_info").tag
+                container = container.Parent
+                If TypeOf container Is Panel OrElse TypeOf container Is Form Then
+                    If container.Controls.ContainsKey("perform_button_info") Then
+                        perf_button = container.Controls("perform_button_info").tag
                         Exit Do
                     End If
                 End If
-            Loop While Not IsNothing(cntner) AndAlso Not TypeOf cntner Is Form
+            Loop While Not IsNothing(container) AndAlso Not TypeOf container Is Form
 
             If Not IsNothing(perf_button) Then
                 perf_button.PerformClick()

@@ -219,16 +219,16 @@ Module ModuleTranslationReplace
   ''' a translation was supplied.
   ''' </summary>
   Private Sub rule_dont_translate_back(info As TranslationReplaceInfo)
-    Dim r As New Regex("^" & Regex.Escape("{["))
-    Dim r_2 As New Regex(Regex.Escape("]}") & "$")
+    Dim re_start As New Regex("^" & Regex.Escape("{["))
+    Dim re_end As New Regex(Regex.Escape("]}") & "$")
 
     For Each item As ReplacedInfo In info.list_replaced_info
       Dim rpl_str As String = item.replaced
       If item.need_translation Then
         rpl_str = item.text_trans
       Else
-        rpl_str = r.Replace(rpl_str, "")
-        rpl_str = r_2.Replace(rpl_str, "")
+        rpl_str = re_start.Replace(rpl_str, "")
+        rpl_str = re_end.Replace(rpl_str, "")
       End If
       ' If the translation altered a placeholder, nothing matches and the placeholder stays in the
       ' output.

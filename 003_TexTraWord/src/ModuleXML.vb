@@ -130,7 +130,7 @@ Module ModuleXML
         Dim d As New XmlDocument
         Try
             ' Form feed is not allowed in XML 1.0, so it is turned into CR before parsing.
-            xml_text = Replace(xml_text, Chr(12), vbCr)
+            xml_text = Replace(xml_text, vbFormFeed, vbCr)
             d.LoadXml(xml_text)
         Catch ex As Exception
             If show_message Then MsgBox(My.Resources.mes_1103 & vbCrLf & vbCrLf & ex.Message)
@@ -148,7 +148,7 @@ Module ModuleXML
     Public Function is_right_xml(ByVal txt As String) As Boolean
         If String.IsNullOrWhiteSpace(txt) Then Return False
         Try
-            txt = Replace(txt, Chr(12), vbCr)
+            txt = Replace(txt, vbFormFeed, vbCr)
             Dim d As New XmlDocument
             d.LoadXml(txt)
         Catch ex As Exception

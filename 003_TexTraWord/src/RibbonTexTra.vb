@@ -93,15 +93,15 @@ Public Class RibbonTexTra
                                                 ' clears the other.
                                                 If checked Then My.Settings.翻訳_コメントに訳文 = False
                                             End Sub
-            Dim func_set1 As EventHandler = Sub(sender1 As Object, e1 As EventArgs)
+            Dim set_ruby_position As EventHandler = Sub(sender1 As Object, e1 As EventArgs)
                                                 ' Both ruby items share this handler, and the sender
                                                 ' decides which option is chosen.
                                                 Dim checked As Boolean = sender1 Is itm_ルビ位置指定あり
                                                 My.Settings.翻訳_コメントに訳文 = checked
                                                 If checked Then My.Settings.原文をコメントに出力 = False
                                             End Sub
-            AddHandler itm_ルビ位置指定なし.Click, func_set1
-            AddHandler itm_ルビ位置指定あり.Click, func_set1
+            AddHandler itm_ルビ位置指定なし.Click, set_ruby_position
+            AddHandler itm_ルビ位置指定あり.Click, set_ruby_position
         End With
         menu.Show(show_location)
     End Sub
@@ -151,7 +151,7 @@ Public Class RibbonTexTra
         If Not String.IsNullOrWhiteSpace(ModuleWordDoc.get_selected_text(True)) Then
             Dim range As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range_selected(True)
             '範囲を再度検索して削除
-            Dim len_tag As String = "{[".Length
+            Dim len_tag As Integer = "{[".Length
             ' The last window start leaves room for a full tag; a 10-character selection is tested
             ' at starts 0 to 8.
             Dim num_chars As Integer = range.End - range.Start - len_tag
@@ -160,16 +160,16 @@ Public Class RibbonTexTra
                 ' Each two-character window is compared with both tags, and a match is deleted in
                 ' place.
                 While i <= num_chars
-                    Dim rg_temp As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range(range.Start + i, range.Start + i + len_tag, True)
-                    If rg_temp.Text = "{[" OrElse rg_temp.Text = "]}" Then
+                    Dim rng_window As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range(range.Start + i, range.Start + i + len_tag, True)
+                    If rng_window.Text = "{[" OrElse rng_window.Text = "]}" Then
                         ' The scan limit shrinks with each deletion because the text is now
                         ' shorter.
-                        num_chars -= rg_temp.Text.Length
+                        num_chars -= rng_window.Text.Length
                         ' Stepping back one, then forward again at the end of the loop, checks the
                         ' same index again after the deleted tag has shifted the following text
                         ' left, so adjacent tags such as "{[]}" are both removed.
                         i -= 1
-                        rg_temp.Text = ""
+                        rng_window.Text = ""
                     End If
                     i += 1
                 End While
@@ -307,27 +307,27 @@ Public Class RibbonTexTra
                         .Add(New ToolStripMenuItem(title_current_word))
                     Else
                         '順番を再配置する。選択範囲のすぐ近くを先頭に持ってくる
-                        Dim list_1岡目 As New List(Of LookUpDicResultInfo)
+                        Dim list_1番目 As New List(Of LookUpDicResultInfo)
                         Dim list_2番目以降 As New List(Of LookUpDicResultInfo)
                         For Each res In list_candidate
                             ' A result is put first when it overlaps the selected span; for
                             ' example, position 3 with length 4 overlaps when index is 0 and
                             ' index_end is 5, since 3 < 5 and 7 > 0.
                             If res.position < range_org.index_end AndAlso res.position + res.length > range_org.index Then
-                                list_1岡目.Add(res)
+                                list_1番目.Add(res)
                             Else
                                 list_2番目以降.Add(res)
                             End If
                         Next
                         ' Overlapping results come first and the rest follow in their original
                         ' order, so candidate numbering depends on this order.
-                        list_1岡目.AddRange(list_2番目以降)
-                        If is_empty(list_1岡目) Then  '値なしの場合
+                        list_1番目.AddRange(list_2番目以降)
+                        If is_empty(list_1番目) Then  '値なしの場合
                             .Add(New ToolStripMenuItem(title_current_word))
                         Else
                             'A)候補の用語を順にリストアップ
                             Dim list_cand_term As New List(Of TermInfo)
-                            For Each res In list_1岡目
+                            For Each res In list_1番目
                                 For Each trm As TermInfo In res.list_term
                                     list_cand_term.Add(trm)
                                 Next
@@ -380,11 +380,11 @@ Public Class RibbonTexTra
                             ' page 1 it reads [1/3].
                             itm_prev.Text = get_message(119, NUM_CAND_IN_PAGE.ToString) & (If(itm_prev.Enabled, " [" & (target_page).ToString & "/" & (target_page_max + 1).ToString & "]", ""))
                             Dim next_clickevent As EventHandler = Sub(sender As Object, e As EventArgs)
-                                                                      Dim i_target_pge As Integer = target_page + (If(sender Is itm_next, 1, -1))
+                                                                      Dim i_target_page As Integer = target_page + (If(sender Is itm_next, 1, -1))
                                                                       ' The candidate list is passed back in so that
                                                                       ' paging never repeats the server lookup, and the
                                                                       ' new menu reopens where the current one stands.
-                                                                      show_辞書メニュー_辞書候補(i_target_pge, list_candidate, menu.Location)
+                                                                      show_辞書メニュー_辞書候補(i_target_page, list_candidate, menu.Location)
                                                                   End Sub
                             AddHandler itm_next.Click, next_clickevent
                             AddHandler itm_prev.Click, next_clickevent
@@ -454,11 +454,11 @@ Public Class RibbonTexTra
     Private Sub set_辞書メニュー_出力先(ByVal itm_parent As ToolStripMenuItem)
         Dim itm_clip As New ToolStripMenuItem(My.Resources.mes_0121)    'クリップボード
         Dim itm_doc As New ToolStripMenuItem(My.Resources.mes_0122)     'Wordの文書
-        Dim str_clipboad_set As String
+        Dim str_clipboard_set As String
         If _dic_cand_output_to_clipboad Then
-            str_clipboad_set = itm_clip.Text
+            str_clipboard_set = itm_clip.Text
         Else
-            str_clipboad_set = itm_doc.Text
+            str_clipboard_set = itm_doc.Text
         End If
         itm_clip.Checked = _dic_cand_output_to_clipboad
         itm_doc.Checked = Not itm_clip.Checked
@@ -501,8 +501,7 @@ Public Class RibbonTexTra
     Private Sub add_web_menu(ByVal menu As ContextMenuStrip, ByVal item_property As ToolStripMenuItem)   'ネットで検索するプロパティメニューを作成
         Dim langs_default() As Language = {CType(My.Settings.lang_org, Language), CType(My.Settings.lang_trans, Language)}
         ' The search language persists across menus and starts as the ribbon's source language.
-        Dim web_lang__ = If(_web_lang <> Language.none, _web_lang, CType(My.Settings.lang_org, Language))
-        Me._web_lang = web_lang__
+        Me._web_lang = If(_web_lang <> Language.none, _web_lang, CType(My.Settings.lang_org, Language))
         Dim web_lang = Me._web_lang
         '------------------------------[インターネットから検索]-------------------------------------------
         '（オンライン辞書）
@@ -567,7 +566,7 @@ Public Class RibbonTexTra
                     End If
 
                     AddHandler itmt.Click, Sub(sd, ev)
-                                               Dim srch1 As SearchSiteInfo = sd.tag
+                                               Dim search_site As SearchSiteInfo = sd.tag
                                                ' The selection is read again at click time, not
                                                ' taken from when the menu was built.
                                                Dim selected_text = (APP_WD.Selection.Text)
@@ -575,7 +574,7 @@ Public Class RibbonTexTra
                                                ' Every "***" in the site URL is replaced by the
                                                ' URL-escaped selection; the asterisks are escaped
                                                ' because this is a regular expression.
-                                               Dim fullURL As String = System.Text.RegularExpressions.Regex.Replace(srch1.url, "\*\*\*", Uri.EscapeDataString(search_word))
+                                               Dim fullURL As String = System.Text.RegularExpressions.Regex.Replace(search_site.url, "\*\*\*", Uri.EscapeDataString(search_word))
                                                Try
                                                    Process.Start(fullURL)
                                                Catch
@@ -707,13 +706,11 @@ Public Class RibbonTexTra
         Dim diagtsv As New SaveFileDialog()
         diagtsv.Title = My.Resources.mes_0135 'tsvファイル
         diagtsv.Filter = My.Resources.mes_0136  'tsvファイル"
-        Dim name1 As String = Path.GetFileNameWithoutExtension(APP_WD.ActiveDocument.Name) + ".tsv"
         ' The proposed file name is the document name with its extension replaced by .tsv.
         diagtsv.FileName = Path.GetFileNameWithoutExtension(APP_WD.ActiveDocument.Name) + ".tsv"
         ' Cancelling the dialog writes nothing.
         If DialogResult.OK = diagtsv.ShowDialog() Then
             tf_target_file = diagtsv.FileName  '選択されたファイル
-            diagtsv = Nothing
             '
             list_data = New List(Of List(Of String))
             For Each text1 In list_text_info
@@ -809,9 +806,9 @@ Public Class RibbonTexTra
     Private Sub localize() '言語の変更
         '========== localize ==============
         '-- 現在のlocaleに合わせる --
-        Dim lid As Integer = APP_WD.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI)
+        Dim lcid As Integer = APP_WD.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI)
         ' The UI culture is taken from Word's UI language before any resources are applied.
-        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(lid)
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(lcid)
         '-- localize --
         Dim resources As New System.ComponentModel.ComponentResourceManager(GetType(RibbonTexTra))
         resources.ApplyResources(Me.ButtonInputVoice, "ButtonInputVoice")
