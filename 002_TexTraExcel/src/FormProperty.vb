@@ -282,7 +282,7 @@ Public Class FormProperty
 
     End Sub
 
-    Private Sub ButtonCancel_Click(sender As Object, e As EventArgs) Handles ButtonClose.Click
+    Private Sub ButtonClose_Click(sender As Object, e As EventArgs) Handles ButtonClose.Click
 
         Call Me.Close()
 

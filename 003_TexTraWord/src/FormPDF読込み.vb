@@ -46,7 +46,6 @@ Public Class FormPDF読込み
             Return
         End If
         _path_pdf = dialog.FileName
-        dialog = Nothing
         LabelFilePath.Text = Path.GetFileName(_path_pdf)
         ToolTip.SetToolTip(LabelFilePath, _path_pdf)
 
@@ -184,7 +183,6 @@ Public Class FormPDF読込み
         Dim texts_pdf_info As String
         Using reader As New StreamReader(path_pdf_info)
             texts_pdf_info = reader.ReadToEnd()
-            reader.Close()
         End Using
 
         '1行ごとに読みこみ,分離文字で分ける。
@@ -842,17 +840,17 @@ Public Class FormPDF読込み
         Public Function serialize(xdoc As Xml.XmlDocument) As Xml.XmlElement Implements IXMLSerializable.serialize
             '文字情報にID設定。
             Dim list_text_info = Me.list_text_info
-            Dim id As Integer = 0
+            Dim id_text As Integer = 0
             For Each t_info In list_text_info
-                t_info.id = id
-                id += 1
+                t_info.id = id_text
+                id_text += 1
             Next
             Dim list_line_info = Me.list_line_info
-            Dim id2 As Integer = 0
+            Dim id_line As Integer = 0
 
             For Each l_info In list_line_info
-                l_info.id = id2
-                id2 += 1
+                l_info.id = id_line
+                id_line += 1
             Next
 
             '自分のノード。
@@ -1287,7 +1285,7 @@ Public Class FormPDF読込み
         ''' 元となる段落情報を作る。
         ''' </summary>
         ''' <param name="list_line_text_info">改行すべき行のリスト。</param>
-        Public Shared Function create_paragpaph_info(list_line_text_info As List(Of LineTextInfo)) As ParagraphTextInfo
+        Public Shared Function create_paragraph_info(list_line_text_info As List(Of LineTextInfo)) As ParagraphTextInfo
             Dim p_info = New ParagraphTextInfo()
             With p_info
                 For Each line In list_line_text_info

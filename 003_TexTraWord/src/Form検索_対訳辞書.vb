@@ -43,7 +43,7 @@ Public Class Form検索_対訳辞書
     Friend Property selected As Boolean = False
 
 
-    Private Sub FormSearchTaiyakuBunsho_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub Form検索_対訳辞書_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
         '言語の初期選択
         Me.ComboBoxLangOrg.SelectedLanguage = CType(My.Settings.lang_org, ModuleConstants.Language)
@@ -95,7 +95,7 @@ Public Class Form検索_対訳辞書
 
     End Sub
 
-    Private Sub ButtonCancel_Click(sender As Object, e As EventArgs) Handles ButtonClose.Click
+    Private Sub ButtonClose_Click(sender As Object, e As EventArgs) Handles ButtonClose.Click
         Me.Close()
     End Sub
 

@@ -12,7 +12,7 @@ Public Class Form登録_対訳
     ''' </summary>
     Private _flg_text_from_editor As Boolean = False
 
-    Private Sub FormRegistTaiyaku_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Private Sub Form登録_対訳_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         ' Binding a TaiyakuInfo list must fill only the designer columns, which are tied to
         ' "source" and "target" through DataPropertyName.
         Me.GridViewTaiyaku.AutoGenerateColumns = False

@@ -26,7 +26,7 @@ Public Class RibbonTexTra
             If Not System.IO.Directory.Exists(folder_backup) Then System.IO.Directory.CreateDirectory(folder_backup)
             ' The new backup is written before pruning, so it counts toward the ten kept files.
             ModuleXML.save_my_setup(folder_backup + "settings_backup_" & Now.ToString("yyMMdd HHmmss") & ".xml")
-            'D)古いバックアップは消しておく
+            '古いバックアップは消しておく
             Dim old_files = IO.Directory.GetFiles(folder_backup, "*.xml").ToList
             ' Backup names carry a fixed-width yyMMdd HHmmss stamp, so sorting by name puts the
             ' oldest first; any other .xml file in the folder is sorted and counted along with
@@ -54,15 +54,15 @@ Public Class RibbonTexTra
         Dim show_location = New System.Drawing.Point(System.Windows.Forms.Cursor.Position.X, System.Windows.Forms.Cursor.Position.Y)
         Dim menu As New ContextMenuStrip
         With menu.Items
-            'A)翻訳 (処理)
+            '翻訳 (処理)
             Dim itm_選択文_翻訳 = DirectCast(.Add(My.Resources.mes_0101), ToolStripMenuItem)
             Dim itm_文単位1 = DirectCast(.Add(My.Resources.mes_0102), ToolStripMenuItem)
             Dim itm_文単位2 = DirectCast(.Add(My.Resources.mes_0103), ToolStripMenuItem)
-            'B)原文の処理
+            '原文の処理
             .Add(New ToolStripSeparator)
             Dim itm_非翻訳領域の設定 = DirectCast(.Add(My.Resources.mes_0139), ToolStripMenuItem)
             Dim itm_非翻訳領域を解除 = DirectCast(.Add(My.Resources.mes_0141), ToolStripMenuItem)
-            'C)翻訳 (設定)
+            '翻訳 (設定)
             .Add(New ToolStripSeparator)
             Dim itm_翻訳_設定 = DirectCast(.Add(My.Resources.mes_0111), ToolStripMenuItem)
             Dim itm_翻訳_訳文 = DirectCast(itm_翻訳_設定.DropDownItems.Add(My.Resources.mes_0138), ToolStripMenuItem)
@@ -118,12 +118,12 @@ Public Class RibbonTexTra
     ''' Wraps the selection in "{[" and "]}" to mark text that should not be translated.
     ''' </summary>
     Private Sub set_no_translation_area()
-        'E)選択範囲を非翻訳範囲に設定
+        '選択範囲を非翻訳範囲に設定
         If ModuleWordDoc.is_selected_text(True) Then
             Dim range As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range_selected(True)
             Dim str_range = ModuleWordDoc.get_range_text(range)
 
-            'D)改行を含めてはいけない
+            '改行を含めてはいけない
             For Each ch In str_range
                 ' A tagged span must stay within one line, so any line-break character cancels the
                 ' operation with a warning.
@@ -178,7 +178,7 @@ Public Class RibbonTexTra
         End If
     End Sub
     Private Sub remove_space_from_range()
-        'F)範囲内のスペース
+        '範囲内のスペース
         If ModuleWordDoc.is_selected_text(False) Then
             Dim range As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range_selected(True)
             Try
@@ -196,7 +196,7 @@ Public Class RibbonTexTra
     End Sub
 
     Private Sub Button辞書引き_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button辞書引き.Click
-        'F)辞書引き 
+        '辞書引き 
         Try
             Dim is_ok As Boolean = ServerAccessor.check_setting_api_info()
             ' When the API settings check fails, the method stops without showing the menu.
@@ -270,7 +270,7 @@ Public Class RibbonTexTra
                                               End Try
                                           End Sub
                 Else
-                    'A)最初に辞書引きした時の結果がある時はそれを利用
+                    '最初に辞書引きした時の結果がある時はそれを利用
                     Dim list_candidate As List(Of LookUpDicResultInfo)
                     ' The first call queries the server; calls made from paging reuse the earlier
                     ' result.
@@ -325,7 +325,7 @@ Public Class RibbonTexTra
                         If is_empty(list_1番目) Then  '値なしの場合
                             .Add(New ToolStripMenuItem(title_current_word))
                         Else
-                            'A)候補の用語を順にリストアップ
+                            '候補の用語を順にリストアップ
                             Dim list_cand_term As New List(Of TermInfo)
                             For Each res In list_1番目
                                 For Each trm As TermInfo In res.list_term
@@ -348,7 +348,7 @@ Public Class RibbonTexTra
                                 itm.Text = (i_cand + 1).ToString + " : " & cand.target & " [" & cand.source & "]"
                                 ' The output target is captured when the menu is built, so
                                 ' changing it in this menu only affects the next menu.
-                                Dim to_clipboard As Boolean = _dic_cand_output_to_clipboad
+                                Dim to_clipboard As Boolean = _dic_cand_output_to_clipboard
                                 itm.ToolTipText = If(to_clipboard, My.Resources.mes_0116, My.Resources.mes_0117)
                                 AddHandler itm.Click, Sub(sender, e)
                                                           If to_clipboard Then
@@ -362,7 +362,7 @@ Public Class RibbonTexTra
                                                       End Sub
                             Next
 
-                            'B)前後のリンク
+                            '前後のリンク
                             .Add(New ToolStripSeparator)
                             Dim itm_next As New ToolStripMenuItem
                             Dim itm_prev As New ToolStripMenuItem
@@ -412,7 +412,7 @@ Public Class RibbonTexTra
     ''' lookup.
     ''' </summary>
     Private Function set_辞書メニュー_言語(ByVal itm_parent As ToolStripMenuItem) As Language()
-        '(1)設定  辞書　⇔　文書言語
+        '設定  辞書　⇔　文書言語
         Dim langs_default() As Language = {CType(My.Settings.lang_org, Language), CType(My.Settings.lang_trans, Language)}
         Dim lang_org As Language = langs_default(0)
         Dim lang_trs As Language = langs_default(1)
@@ -446,8 +446,8 @@ Public Class RibbonTexTra
         Return {langs_dic(0), langs_dic(1)}
     End Function
 
-    '(3)出力先：クリップボード or 本文
-    Private _dic_cand_output_to_clipboad As Boolean = True
+    '出力先：クリップボード or 本文
+    Private _dic_cand_output_to_clipboard As Boolean = True
     ''' <summary>
     ''' Adds the choice between the clipboard and the document as the target for a chosen candidate.
     ''' </summary>
@@ -455,18 +455,18 @@ Public Class RibbonTexTra
         Dim itm_clip As New ToolStripMenuItem(My.Resources.mes_0121)    'クリップボード
         Dim itm_doc As New ToolStripMenuItem(My.Resources.mes_0122)     'Wordの文書
         Dim str_clipboard_set As String
-        If _dic_cand_output_to_clipboad Then
+        If _dic_cand_output_to_clipboard Then
             str_clipboard_set = itm_clip.Text
         Else
             str_clipboard_set = itm_doc.Text
         End If
-        itm_clip.Checked = _dic_cand_output_to_clipboad
+        itm_clip.Checked = _dic_cand_output_to_clipboard
         itm_doc.Checked = Not itm_clip.Checked
         Dim itm_parent_トピック As New ToolStripMenuItem(My.Resources.mes_0123)  '候補の出力先
         itm_parent.DropDownItems.Add(itm_parent_トピック)
         itm_parent_トピック.DropDownItems.Add(itm_clip)
         itm_parent_トピック.DropDownItems.Add(itm_doc)
-        Dim output_changed As EventHandler = Sub(sd, ev) Me._dic_cand_output_to_clipboad = (sd Is itm_clip)
+        Dim output_changed As EventHandler = Sub(sd, ev) Me._dic_cand_output_to_clipboard = (sd Is itm_clip)
         AddHandler itm_clip.Click, output_changed
         AddHandler itm_doc.Click, output_changed
 
@@ -492,7 +492,6 @@ Public Class RibbonTexTra
                                   End Try
                               End Sub
     End Sub
-    '(2)
     Private _web_lang As Language = Language.none   '最後に選択された言語
     ''' <summary>
     ''' Adds the search language and site settings to the property submenu, and adds the matching
@@ -512,7 +511,7 @@ Public Class RibbonTexTra
             Dim itm_sites = New ToolStripMenuItem(My.Resources.mes_0126) '検索する場所
             itm_parent_ネットで検索.DropDownItems.Add(itm_langs)
             itm_parent_ネットで検索.DropDownItems.Add(itm_sites)
-            'E)・インターネットから検索 
+            'インターネットから検索 
             '(辞書検索　言語)
             .Add(New ToolStripSeparator)
 
@@ -569,8 +568,7 @@ Public Class RibbonTexTra
                                                Dim search_site As SearchSiteInfo = sd.tag
                                                ' The selection is read again at click time, not
                                                ' taken from when the menu was built.
-                                               Dim selected_text = (APP_WD.Selection.Text)
-                                               Dim search_word As String = selected_text
+                                               Dim search_word As String = APP_WD.Selection.Text
                                                ' Every "***" in the site URL is replaced by the
                                                ' URL-escaped selection; the asterisks are escaped
                                                ' because this is a regular expression.
@@ -593,16 +591,16 @@ Public Class RibbonTexTra
 
         End With
     End Sub
-    '***** E)設定 *****
+    '***** 設定 *****
     Private Sub Button設定_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button設定.Click
         Dim show_location = New System.Drawing.Point(System.Windows.Forms.Cursor.Position.X, System.Windows.Forms.Cursor.Position.Y)
         Dim menu As New ContextMenuStrip
         With menu.Items
-            'F)　設定
+            '設定
             Dim itm_property = DirectCast(.Add(My.Resources.mes_0021), ToolStripMenuItem)
-            'B)アカウント認証
+            'アカウント認証
             Dim itm_auth = DirectCast(.Add(My.Resources.mes_0020), ToolStripMenuItem)
-            'I) ヘルプ
+            'ヘルプ
             Dim itm_help = DirectCast(.Add(My.Resources.mes_0022), ToolStripMenuItem)
             Dim itm_manual = DirectCast(itm_help.DropDownItems.Add(My.Resources.mes_0137), ToolStripMenuItem)
             Dim itm_qa = DirectCast(itm_help.DropDownItems.Add("QA"), ToolStripMenuItem)
@@ -658,7 +656,7 @@ Public Class RibbonTexTra
     ''' <summary>
     ''' Handles every export item; the item's Tag encodes which text is written and in which form.
     ''' </summary>
-    Private Sub output_trans(ByVal sendermi As ToolStripMenuItem, ByVal emi As EventArgs)   '翻訳した文の出力
+    Private Sub output_trans(ByVal sender As ToolStripMenuItem, ByVal e As EventArgs)   '翻訳した文の出力
         '翻訳文を取得する
         Dim list_text_info As List(Of ModuleBean.TextInfo) = ModuleWordDoc.get_list_text_info()
         If is_empty(list_text_info) Then
@@ -668,7 +666,7 @@ Public Class RibbonTexTra
 
         Dim target_types As String() = _output_trans_target_types
         Dim target_sents As String() = _output_trans_target_sents
-        Dim target_type = sendermi.Tag.ToString
+        Dim target_type = sender.Tag.ToString
         ' The Tag is built as type & "_" & sentence, so none of these resource strings may contain
         ' "_", and the second type label must not contain the first.
         Dim is_org_trans_doc As Boolean = target_type.Contains(target_types(0))  '先頭が訳文指定かどうか
@@ -689,9 +687,9 @@ Public Class RibbonTexTra
 
         ' The first type writes through ModuleWordDoc; the second writes a TSV file.
         If is_org_trans_doc Then
-            ModuleWordDoc.output_対訳(list_text_info, target)  'A-1)翻訳文　対訳を出力
+            ModuleWordDoc.output_対訳(list_text_info, target)  '翻訳文　対訳を出力
         Else
-            output_対訳(list_text_info, target)  'A-2)翻訳文　原文をtsv出力
+            output_対訳(list_text_info, target)  '翻訳文　原文をtsv出力
         End If
 
     End Sub
@@ -702,7 +700,7 @@ Public Class RibbonTexTra
         Dim tf_target_file As String = Nothing
         Dim list_data As List(Of List(Of String))
 
-        'C) tsvファイル出力先選択dialog
+        'tsvファイル出力先選択dialog
         Dim diagtsv As New SaveFileDialog()
         diagtsv.Title = My.Resources.mes_0135 'tsvファイル
         diagtsv.Filter = My.Resources.mes_0136  'tsvファイル"
@@ -713,16 +711,16 @@ Public Class RibbonTexTra
             tf_target_file = diagtsv.FileName  '選択されたファイル
             '
             list_data = New List(Of List(Of String))
-            For Each text1 In list_text_info
+            For Each text_info In list_text_info
                 Select Case target
                     Case ModuleConstants.出力対象.原文
-                        list_data.Add({text1.text_org}.ToList)   'D)原文
+                        list_data.Add({text_info.text_org}.ToList)   '原文
                     Case ModuleConstants.出力対象.訳文
-                        list_data.Add({text1.text_trans}.ToList)   'E)訳文
+                        list_data.Add({text_info.text_trans}.ToList)   '訳文
                     Case ModuleConstants.出力対象.両方
                         ' In both mode each row has two columns, source then translation; the
                         ' other modes write one column.
-                        list_data.Add({text1.text_org, text1.text_trans}.ToList) 'F) 訳-原文' 
+                        list_data.Add({text_info.text_org, text_info.text_trans}.ToList) '訳-原文' 
                 End Select
             Next
             '-- 出力  --
@@ -731,7 +729,7 @@ Public Class RibbonTexTra
     End Sub
 
 
-    '***** F)ヘルプ *****
+    '***** ヘルプ *****
     Private Sub Buttonヘルプ_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Buttonヘルプ.Click
         open_ヘルプ()
     End Sub
@@ -779,10 +777,10 @@ Public Class RibbonTexTra
     End Sub
     Private Sub ButtonReplaceLang_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles ButtonReplaceLang.Click
         '言語変換
-        Dim lang1 As Integer = DropDownLang1.SelectedItemIndex
-        Dim lang2 As Integer = DropDownLang2.SelectedItemIndex
-        DropDownLang1.SelectedItemIndex = lang2
-        DropDownLang2.SelectedItemIndex = lang1
+        Dim index1 As Integer = DropDownLang1.SelectedItemIndex
+        Dim index2 As Integer = DropDownLang2.SelectedItemIndex
+        DropDownLang1.SelectedItemIndex = index2
+        DropDownLang2.SelectedItemIndex = index1
         ' The handler is called directly so the swapped pair is written to settings.
         DropDownLang1_SelectionChanged(sender, e)
     End Sub
@@ -791,11 +789,11 @@ Public Class RibbonTexTra
         Dim show_location = New System.Drawing.Point(System.Windows.Forms.Cursor.Position.X, System.Windows.Forms.Cursor.Position.Y)
         Dim menu As New ContextMenuStrip
         With menu.Items
-            'F)PDF読込み
-            Dim itm_property = DirectCast(.Add(My.Resources.mes_1901), ToolStripMenuItem)
-            'A)更新履歴
+            'PDF読込み
+            Dim itm_pdf = DirectCast(.Add(My.Resources.mes_1901), ToolStripMenuItem)
+            '更新履歴
             Dim itm_log = DirectCast(.Add(My.Resources.mes_0145), ToolStripMenuItem)
-            AddHandler itm_property.Click, Sub(sender1, e1) Call New FormPDF読込み().ShowDialog()
+            AddHandler itm_pdf.Click, Sub(sender1, e1) Call New FormPDF読込み().ShowDialog()
             AddHandler itm_log.Click, Sub(sender1, e1) Process.Start(PATH_EXE & "Update history.txt")
         End With
         menu.Show(show_location)
@@ -814,7 +812,6 @@ Public Class RibbonTexTra
         resources.ApplyResources(Me.ButtonInputVoice, "ButtonInputVoice")
         resources.ApplyResources(Me.ButtonReplaceLang, "ButtonReplaceLang")
         resources.ApplyResources(Me.ButtonTranslate, "ButtonTranslate")
-        resources.ApplyResources(Me.ButtonReplaceLang, "ButtonReplaceLang")
         resources.ApplyResources(Me.Buttonヘルプ, "Buttonヘルプ")
         resources.ApplyResources(Me.Button辞書引き, "Button辞書引き")
         resources.ApplyResources(Me.Button出力, "Button出力")
@@ -842,14 +839,14 @@ Public Class RibbonTexTra
             My.Settings.lang_org = Language.ja
             My.Settings.lang_trans = Language.en
         End If
-        For Each lang1 In DropDownLang1.Items
-            If lang1.Tag = My.Settings.lang_org Then
-                DropDownLang1.SelectedItem = lang1
+        For Each item In DropDownLang1.Items
+            If item.Tag = My.Settings.lang_org Then
+                DropDownLang1.SelectedItem = item
             End If
         Next
-        For Each lang2 In DropDownLang2.Items
-            If lang2.Tag = My.Settings.lang_trans Then
-                DropDownLang2.SelectedItem = lang2
+        For Each item In DropDownLang2.Items
+            If item.Tag = My.Settings.lang_trans Then
+                DropDownLang2.SelectedItem = item
             End If
         Next
 
