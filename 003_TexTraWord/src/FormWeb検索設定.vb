@@ -2,7 +2,6 @@ Imports TexTraWord.ModuleConstants
 Imports TexTraWord.ModuleBean
 Imports TexTraWord.ModuleControl
 Imports System.Text.RegularExpressions
-Imports System.Windows.Forms.DataGridViewCellMouseEventArgs
 
 Public Class FormWeb検索設定
 
@@ -36,9 +35,7 @@ Public Class FormWeb検索設定
     Private Sub FormWeb検索設定_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         '設定に変更ある場合は確認メッセージ表示・保存処理
         If Not _last_保存設定 = get_save_data() Then
-            Dim _
-                dlg =
-                    MsgBox(My.Resources.mes_0301, MsgBoxStyle.Information Or MsgBoxStyle.YesNoCancel Or MsgBoxStyle.DefaultButton1)
+            Dim dlg = MsgBox(My.Resources.mes_0301, MsgBoxStyle.Information Or MsgBoxStyle.YesNoCancel Or MsgBoxStyle.DefaultButton1)
 
             ' Cancel keeps the form open, Yes saves and closes only if validation passes, and No
             ' closes without saving.

@@ -61,9 +61,7 @@ Public Module ModuleConstants
         If IsNothing(key_registry) Then
             Return Nothing
         End If
-        Dim manifest As String
-
-        manifest = key_registry.GetValue("Manifest")
+        Dim manifest As String = key_registry.GetValue("Manifest")
         key_registry.Close()
 
         If String.IsNullOrWhiteSpace(manifest) Then
@@ -71,9 +69,8 @@ Public Module ModuleConstants
         End If
 
         Dim sep_index As Integer = manifest.LastIndexOf("|")
-        Dim regex_file As String = Regex.Replace(If(sep_index >= 0, manifest.Substring(0, sep_index), manifest), "^file:///", "")
-        Dim str_dirname As String = System.IO.Path.GetDirectoryName(regex_file) + "\"
-        Return str_dirname
+        Dim path_manifest As String = Regex.Replace(If(sep_index >= 0, manifest.Substring(0, sep_index), manifest), "^file:///", "")
+        Return System.IO.Path.GetDirectoryName(path_manifest) + "\"
 
     End Function
 

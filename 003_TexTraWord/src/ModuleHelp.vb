@@ -19,8 +19,8 @@ Module ModuleHelp
     Dim dir_manual As String = MANUAL_FOLDER
     Dim path_help_map As String = dir_manual & "help_map.txt"
     Dim dir_html As String = dir_manual & "htmls\"
-    Dim safe_version As String = System.Reflection.Assembly.GetExecutingAssembly.Location
-    Dim ver_word_add_in As String = System.Diagnostics.FileVersionInfo.GetVersionInfo(safe_version).ProductVersion
+    Dim path_assembly As String = System.Reflection.Assembly.GetExecutingAssembly.Location
+    Dim ver_word_add_in As String = System.Diagnostics.FileVersionInfo.GetVersionInfo(path_assembly).ProductVersion
 
     Dim path_ver As String = dir_manual & "ver.txt"
     Dim do_deploy_manual As Boolean = True
@@ -70,15 +70,15 @@ Module ModuleHelp
     Dim url As String = get_url(key, path_help_map)
 
     Dim path_html As String = path_本体.Replace("メイン.html", "TexTra2.html")
-    Dim dt As String = Nothing
+    Dim html As String = Nothing
     Using sr As New StreamReader(path_本体)
-      dt = sr.ReadToEnd
+      html = sr.ReadToEnd
       If Not String.IsNullOrWhiteSpace(url) Then
-        dt = dt.Replace("TexTra.html", url)
+        html = html.Replace("TexTra.html", url)
       End If
     End Using
     Using sw As New StreamWriter(path_html)
-      sw.Write(dt)
+      sw.Write(html)
     End Using
     Process.Start(path_html)
   End Sub
@@ -152,15 +152,15 @@ Module ModuleHelp
 
     ' Only the file-name part of the mapped URL is substituted.
     Dim path_html As String = Replace(path_本体, "メイン.html", "TexTra Word.html")
-    Dim dt As String = Nothing
+    Dim html As String = Nothing
     Using sr As New StreamReader(path_本体)
-      dt = sr.ReadToEnd
+      html = sr.ReadToEnd
       If Not String.IsNullOrWhiteSpace(url) Then
-        dt = Replace(dt, "TexTra.html", System.IO.Path.GetFileName(url))
+        html = Replace(html, "TexTra.html", System.IO.Path.GetFileName(url))
       End If
     End Using
     Using sw As New StreamWriter(path_html)
-      sw.Write(dt)
+      sw.Write(html)
     End Using
     Process.Start(path_html)
   End Sub
@@ -173,18 +173,18 @@ Module ModuleHelp
   ''' Loads once per process from the first path whose map is read; later paths are ignored. A
   ''' missing file leaves both tables empty until a later call finds it.
   ''' </summary>
-  Private Sub ready_url_table(path_dir_help As String)
+  Private Sub ready_url_table(path_help_map As String)
     If Not IsNothing(_table_url) AndAlso _table_url.Count > 0 Then
       Return
     End If
     _table_url = New Dictionary(Of String, String)
     _table_help_info = New Dictionary(Of String, String())
 
-    If Not File.Exists(path_dir_help) Then
+    If Not File.Exists(path_help_map) Then
       Return
     End If
 
-    Dim table As List(Of String()) = get_tsv(path_dir_help, False, Nothing)
+    Dim table As List(Of String()) = get_tsv(path_help_map, False, Nothing)
     For Each params() As String In table
       ' Rows with fewer than two columns throw and are skipped; a duplicate key keeps its last
       ' row.

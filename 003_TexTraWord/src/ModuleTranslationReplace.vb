@@ -174,8 +174,8 @@ Module ModuleTranslationReplace
     Dim replace_info As New TranslationReplaceInfo(text_org, lang_org, lang_trs)
 
     ' Both pre-translation lists hold the same rule, so the choice of list has no effect here.
-    Dim _rules As List(Of method_rule) = If(lang_org = Language.ja, _rules_before_ja, _rules_before_en)
-    For Each rule As method_rule In _rules
+    Dim rules As List(Of method_rule) = If(lang_org = Language.ja, _rules_before_ja, _rules_before_en)
+    For Each rule As method_rule In rules
       rule.Invoke(replace_info)
     Next
     Return replace_info
@@ -183,8 +183,8 @@ Module ModuleTranslationReplace
 
   Public Function do_翻訳補正_翻訳後(rep_info As TranslationReplaceInfo) As String
     ' Selects by target language, as restore_org does: the rules work on the translation.
-    Dim _rules As List(Of method_rule) = If(rep_info.lang_trs = Language.ja, _rules_after_ja, _rules_after_en)
-    For Each rule As method_rule In _rules
+    Dim rules As List(Of method_rule) = If(rep_info.lang_trs = Language.ja, _rules_after_ja, _rules_after_en)
+    For Each rule As method_rule In rules
       rule.Invoke(rep_info)
     Next
 
@@ -194,7 +194,7 @@ Module ModuleTranslationReplace
   Private Sub rule_dont_translate_replace(info As TranslationReplaceInfo)
     ' The lazy match splits "{[a]} x {[b]}" into two matches, and a passage cannot span a line
     ' break.
-    Dim r As New Regex(Regex.Escape("{[") & ".*?" & Regex.Escape("]}"))
+    Dim r As New Regex(Regex.Escape(NO_TRANS_ST) & ".*?" & Regex.Escape(NO_TRANS_ED))
     Dim ind As Integer = 0
     For Each match As Match In r.Matches(info.text_org)
       ' The index becomes four digits, each mapped to a letter A–J, e.g. 12 gives "0012", then
@@ -219,8 +219,8 @@ Module ModuleTranslationReplace
   ''' a translation was supplied.
   ''' </summary>
   Private Sub rule_dont_translate_back(info As TranslationReplaceInfo)
-    Dim re_start As New Regex("^" & Regex.Escape("{["))
-    Dim re_end As New Regex(Regex.Escape("]}") & "$")
+    Dim re_start As New Regex("^" & Regex.Escape(NO_TRANS_ST))
+    Dim re_end As New Regex(Regex.Escape(NO_TRANS_ED) & "$")
 
     For Each item As ReplacedInfo In info.list_replaced_info
       Dim rpl_str As String = item.replaced
@@ -252,16 +252,16 @@ Module ModuleTranslationReplace
   Public Function replace_org(txt_org As String, lang_org As Language, lang_trs As Language) As TranslationReplaceInfo
     Dim replace_info As New TranslationReplaceInfo(txt_org, lang_org, lang_trs)
 
-    Dim _rules As List(Of method_rule) = If(replace_info.is_lang_org_like_en, _rules_before_en, _rules_before_ja)
-    For Each rule As method_rule In _rules
+    Dim rules As List(Of method_rule) = If(replace_info.is_lang_org_like_en, _rules_before_en, _rules_before_ja)
+    For Each rule As method_rule In rules
       rule.Invoke(replace_info)
     Next
     Return replace_info
   End Function
 
   Public Function restore_org(info As TranslationReplaceInfo) As TranslationReplaceInfo
-    Dim _rules As List(Of method_rule) = If(info.is_lang_trs_like_en, _rules_after_en, _rules_after_ja)
-    For Each rule As method_rule In _rules
+    Dim rules As List(Of method_rule) = If(info.is_lang_trs_like_en, _rules_after_en, _rules_after_ja)
+    For Each rule As method_rule In rules
       rule.Invoke(info)
     Next
     Return info

@@ -84,9 +84,7 @@ Module ModuleXML
             Next
             If found_ToString Then
                 root.AppendChild(new_element)
-                Dim new_element_value As String
-                new_element_value = If(val_bean IsNot Nothing, val_bean.ToString, "")
-                new_element.InnerText = new_element_value
+                new_element.InnerText = If(val_bean IsNot Nothing, val_bean.ToString, "")
             End If
         Next
 

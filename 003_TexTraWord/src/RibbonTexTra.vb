@@ -134,11 +134,11 @@ Public Class RibbonTexTra
             Next
             Try
                 '選択範囲にタグを設定
-                ModuleWordDoc.get_range(range.Start, -1, True).Text = "{["
-                ModuleWordDoc.get_range(range.End, -1, True).Text = "]}"
+                ModuleWordDoc.get_range(range.Start, -1, True).Text = NO_TRANS_ST
+                ModuleWordDoc.get_range(range.End, -1, True).Text = NO_TRANS_ED
                 ' The selection is widened by the tag length so that it covers the tagged text
                 ' after both tags are inserted.
-                range.End += "{[".Length
+                range.End += NO_TRANS_ST.Length
                 range.Select()
             Catch ex As Exception
             End Try
@@ -151,7 +151,7 @@ Public Class RibbonTexTra
         If Not String.IsNullOrWhiteSpace(ModuleWordDoc.get_selected_text(True)) Then
             Dim range As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range_selected(True)
             '範囲を再度検索して削除
-            Dim len_tag As Integer = "{[".Length
+            Dim len_tag As Integer = NO_TRANS_ST.Length
             ' The last window start leaves room for a full tag; a 10-character selection is tested
             ' at starts 0 to 8.
             Dim num_chars As Integer = range.End - range.Start - len_tag
@@ -161,7 +161,7 @@ Public Class RibbonTexTra
                 ' place.
                 While i <= num_chars
                     Dim rng_window As Microsoft.Office.Interop.Word.Range = ModuleWordDoc.get_range(range.Start + i, range.Start + i + len_tag, True)
-                    If rng_window.Text = "{[" OrElse rng_window.Text = "]}" Then
+                    If rng_window.Text = NO_TRANS_ST OrElse rng_window.Text = NO_TRANS_ED Then
                         ' The scan limit shrinks with each deletion because the text is now
                         ' shorter.
                         num_chars -= rng_window.Text.Length
