@@ -451,11 +451,8 @@ Public Class FormProperty
 
     Private Sub save_lang()
 
-        Dim source As Language = Me.ComboBoxLangOrg.SelectedLanguage
-        Dim target As Language = Me.ComboBoxLangTrans.SelectedLanguage
-
-        My.Settings.lang_org = source
-        My.Settings.lang_trans = target
+        My.Settings.lang_org = Me.ComboBoxLangOrg.SelectedLanguage
+        My.Settings.lang_trans = Me.ComboBoxLangTrans.SelectedLanguage
 
     End Sub
 
@@ -605,9 +602,7 @@ Public Class FormProperty
 
             If .ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
 
-            Dim file_name As String = .FileName
-
-            If ModuleXML.load_my_setup(file_name) Then MsgBox(My.Resources.mes_0407, MsgBoxStyle.Information)
+            If ModuleXML.load_my_setup(.FileName) Then MsgBox(My.Resources.mes_0407, MsgBoxStyle.Information)
 
             ' Closes whether or not the load succeeded.
             Me.Close()
