@@ -58,7 +58,7 @@ Public Module ModuleControl
         SIF_ALL = (SIF_RANGE Or SIF_PAGE Or SIF_POS Or SIF_TRACKPOS)
     End Enum
 
-#Region "a.グリッド　グリッド"
+#Region "グリッド"
 
     ''' <summary>グリッドのチェックボックス、コンボを設定する</summary>
     ''' <param name="grid">設定するグリッド</param>
@@ -209,19 +209,19 @@ Public Module ModuleControl
 
 #End Region
 
-#Region "c.リンクラベル リンクラベル"
+#Region "リンクラベル"
 
 #End Region
 
-#Region "d.ボタン　ボタン"
+#Region "ボタン"
 
 #End Region
 
-#Region "e.チェックボックス リチェックボックが"
+#Region "チェックボックス"
 
 #End Region
 
-#Region "f.テキストボックス　テキストボックス"
+#Region "テキストボックス"
 
     ''' <summary>リッチテキストボックスへの貼り付けを、書式なしのテキストだけにする。</summary>
     ''' <param name="rtb"></param>

@@ -23,18 +23,18 @@ Public Class ButtonHelp
 
     End Sub
     Private Sub ButtonHelp_Click(sender As Object, e As EventArgs) Handles Me.Click
-        Dim func_args_list As List(Of String)
-        Dim open_ヘルプ_args As String
+        Dim keys As List(Of String)
+        Dim item_name As String
         If Not String.IsNullOrWhiteSpace(_URLKey) Then
             ' Split does not trim, so "a, b" yields the key " b".
-            func_args_list = Split(_URLKey, ",").ToList        'open_ヘルプメソッド呼び出しのための引数取得
-            If func_args_list.Count > 1 Then
+            keys = Split(_URLKey, ",").ToList        'open_ヘルプメソッド呼び出しのための引数取得
+            If keys.Count > 1 Then
                 'URLが複数ヘルプファイルのオープンをサブメニューに表示
                 Dim mnu As New ContextMenuStrip
-                For Each arg As String In func_args_list
-                    open_ヘルプ_args = get_help_item_name(arg)
-                    If Not String.IsNullOrWhiteSpace(open_ヘルプ_args) Then
-                        With mnu.Items.Add(open_ヘルプ_args)
+                For Each arg As String In keys
+                    item_name = get_help_item_name(arg)
+                    If Not String.IsNullOrWhiteSpace(item_name) Then
+                        With mnu.Items.Add(item_name)
                             .Tag = arg
                             AddHandler .Click, AddressOf open_help
                         End With
@@ -52,7 +52,7 @@ Public Class ButtonHelp
                 Exit Sub
             Else
                 'open_ヘルプメソッドのキー指定
-                open_ヘルプ(func_args_list(0))
+                open_ヘルプ(keys(0))
 
                 Exit Sub
             End If
