@@ -67,7 +67,7 @@ Module ModuleUtils
 
                 ' 再翻訳エラーの時は本文にてエラーが割り当てられているので
                 ' errorに対応するエラーを使用
-                If (response.code = "100") Then
+                If (response.code = ServerAccessor.APIResponseBean.ERROR_CD_NOT_FROM_SERVER) Then
                     ' Code "100" always uses error_message, whatever the fallbacks found.
                     message = response.error_message
                 End If

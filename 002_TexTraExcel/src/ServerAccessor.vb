@@ -368,7 +368,7 @@ Module ServerAccessor
             Loop While retry_cnt < 3
 
             If retry_cnt = 3 Then
-                code = APIResponseBean.ERROR_CD_COMUNICATION
+                code = APIResponseBean.ERROR_CD_COMMUNICATION
             End If
 
             If retry_cnt < 3 Then
@@ -474,7 +474,7 @@ Module ServerAccessor
             MsgBox(msg, MsgBoxStyle.Exclamation)
             ' Code "100" is not in the code table, so code_message gives the unknown-code text for
             ' it.
-            Return New APIResponseBean With {.code = "100", .error_message = msg}
+            Return New APIResponseBean With {.code = APIResponseBean.ERROR_CD_NOT_FROM_SERVER, .error_message = msg}
         Else
             Return Nothing
         End If
@@ -587,7 +587,7 @@ Module ServerAccessor
             If dic_info_table.Count = 0 Then
                 resp_bean.error_message = My.Resources.mes_1224 & vbCrLf & My.Resources.mes_1225
                 resp_bean.message_processing = ""
-                resp_bean.code = "100"
+                resp_bean.code = APIResponseBean.ERROR_CD_NOT_FROM_SERVER
                 Return resp_bean
             End If
             '辞書の指定がなければ利用可能な辞書をすべて指定
@@ -740,32 +740,31 @@ Module ServerAccessor
         ''' </summary>
         ''' <remarks></remarks>
         Shared Sub New()
-            Dim fields = table_code_message
-            fields.Add("0", My.Resources.mes_1203)
+            table_code_message.Add("0", My.Resources.mes_1203)
             ' Code 101 is set locally after three rejected attempts, not by the server.
-            fields.Add(ERROR_CD_COMUNICATION, My.Resources.mes_0039)
-            fields.Add("500", My.Resources.mes_1204)
-            fields.Add("501", My.Resources.mes_1205)
-            fields.Add("502", My.Resources.mes_1206)
-            fields.Add("510", My.Resources.mes_1207)
-            fields.Add("511", My.Resources.mes_1208)
-            fields.Add("520", My.Resources.mes_1209)
+            table_code_message.Add(ERROR_CD_COMMUNICATION, My.Resources.mes_0039)
+            table_code_message.Add("500", My.Resources.mes_1204)
+            table_code_message.Add("501", My.Resources.mes_1205)
+            table_code_message.Add("502", My.Resources.mes_1206)
+            table_code_message.Add("510", My.Resources.mes_1207)
+            table_code_message.Add("511", My.Resources.mes_1208)
+            table_code_message.Add("520", My.Resources.mes_1209)
             ' Codes 520 and 521 share one message.
-            fields.Add("521", My.Resources.mes_1209)
-            fields.Add("522", My.Resources.mes_1210)
-            fields.Add("523", My.Resources.mes_1211)
-            fields.Add("524", My.Resources.mes_1212)
-            fields.Add("525", My.Resources.mes_1228)
-            fields.Add("530", My.Resources.mes_1213)
-            fields.Add("531", My.Resources.mes_1214)
-            fields.Add(ERROR_CD_NO_RESULT, My.Resources.mes_1215)
+            table_code_message.Add("521", My.Resources.mes_1209)
+            table_code_message.Add("522", My.Resources.mes_1210)
+            table_code_message.Add("523", My.Resources.mes_1211)
+            table_code_message.Add("524", My.Resources.mes_1212)
+            table_code_message.Add("525", My.Resources.mes_1228)
+            table_code_message.Add("530", My.Resources.mes_1213)
+            table_code_message.Add("531", My.Resources.mes_1214)
+            table_code_message.Add(ERROR_CD_NO_RESULT, My.Resources.mes_1215)
         End Sub
 
         Public Const ERROR_CD_NOT_FROM_SERVER As String = "100"
 
         Public Const ERROR_CD_NO_RESULT As String = "532"
 
-        Public Const ERROR_CD_COMUNICATION As String = "101"
+        Public Const ERROR_CD_COMMUNICATION As String = "101"
 
         Private _error_message As String
 
