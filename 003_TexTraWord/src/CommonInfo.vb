@@ -65,7 +65,7 @@ Module CommonInfo
         End If
         Dim list_dic As New List(Of TermDicInfo)
         ' 除外リストに入ってる辞書を除く 
-        Dim list_dic_id_dont_use As String = My.Settings.dic_word_dont_use
+        Dim tsv_dont_use As String = My.Settings.dic_word_dont_use
         Dim info_search_dic_term As New SearchDicInfo
         info_search_dic_term.language_source = lang_org
         info_search_dic_term.language_target = lang_trans
@@ -78,10 +78,10 @@ Module CommonInfo
         Dim list_id_not_use As New List(Of String)
         ' Each exclusion row must hold at least three fields: source code, target code and
         ' dictionary id. Only rows for the current pair take effect.
-        Dim list_dic_id_notuse As List(Of String()) = ModuleText.get_tsv_unescaped(list_dic_id_dont_use)
+        Dim rows_dont_use As List(Of String()) = ModuleText.get_tsv_unescaped(tsv_dont_use)
         Dim cd_lang_org As String = ModuleConstants.get_lang_cd(lang_org)
         Dim cd_lang_trans As String = ModuleConstants.get_lang_cd(lang_trans)
-        For Each arr_item As String() In list_dic_id_notuse
+        For Each arr_item As String() In rows_dont_use
             If arr_item(0) = cd_lang_org AndAlso arr_item(1) = cd_lang_trans Then
                 list_id_not_use.Add(arr_item(2))
             End If
@@ -129,13 +129,13 @@ Module CommonInfo
             Return _list_dic_taiyaku_use
         End If
         ' 除外リストに入ってる辞書を除く 
-        Dim list_dic_id_dont_use As String = My.Settings.dic_taiyaku_dont_use
+        Dim tsv_dont_use As String = My.Settings.dic_taiyaku_dont_use
         Dim list_dic As New List(Of TaiyakuDicInfo)
         Dim list_id_not_use As New List(Of String)
-        Dim list_dic_id_notuse As List(Of String()) = ModuleText.get_tsv_unescaped(list_dic_id_dont_use)
+        Dim rows_dont_use As List(Of String()) = ModuleText.get_tsv_unescaped(tsv_dont_use)
         Dim cd_lang_org As String = ModuleConstants.get_lang_cd(lang_org)
         Dim cd_lang_trans As String = ModuleConstants.get_lang_cd(lang_trans)
-        For Each arr_item As String() In list_dic_id_notuse
+        For Each arr_item As String() In rows_dont_use
             If arr_item(0) = cd_lang_org AndAlso arr_item(1) = cd_lang_trans Then
                 list_id_not_use.Add(arr_item(2))
             End If
@@ -191,13 +191,11 @@ Module CommonInfo
                 Continue For
             End If
 
-            Dim app As Object
-            Dim res_version As Integer
             ' CreateObject starts a new application instance. DisplayAlerts is turned off before
             ' Quit so no prompt can block, and the COM reference is released so the process can
             ' exit.
-            app = CreateObject(list_target(i))
-            res_version = app.Version()
+            Dim app As Object = CreateObject(list_target(i))
+            Dim res_version As Integer = app.Version()
             app.DisplayAlerts = False
             app.quit()
             If System.Runtime.InteropServices.Marshal.IsComObject(app) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(app)

@@ -65,17 +65,17 @@ Public Class Form検索_対訳辞書
     ''' <param name="e"></param>
     Private Sub ButtonSearch_Click(sender As Object, e As EventArgs) Handles ButtonSearch.Click
 
-        Dim ar = ServerAccessor.search_dic_taiyaku(New ModuleBean.SearchTaiyakuDicInfo() With {
+        Dim api_res = ServerAccessor.search_dic_taiyaku(New ModuleBean.SearchTaiyakuDicInfo() With {
             .language_source = ComboBoxLangOrg.SelectedLanguage,
             .language_target = ComboBoxLangTrans.SelectedLanguage
         })
         ' On a False result the grid keeps the rows from the previous search.
-        If Not ModuleUtils.show_error_message_from_server(Nothing, My.Resources.mes_1601, ar) Then
+        If Not ModuleUtils.show_error_message_from_server(Nothing, My.Resources.mes_1601, api_res) Then
             Exit Sub
         End If
 
         '元の文書情報リスト
-        Dim bunsho_list = DirectCast(ar.value, List(Of ModuleBean.TaiyakuDicInfo))
+        Dim bunsho_list = DirectCast(api_res.value, List(Of ModuleBean.TaiyakuDicInfo))
 
         '一覧の元項目
         Dim grid_list = New List(Of GridInfoSearchResult)

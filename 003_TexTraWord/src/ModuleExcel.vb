@@ -236,10 +236,10 @@ Module ModuleExcel
 
         ' 設定
         Dim line As List(Of String)
-        For list As Integer = 0 To list_output.Count - 1
-            line = list_output(list)
+        For row As Integer = 0 To list_output.Count - 1
+            line = list_output(row)
             For i As Integer = 0 To line.Count - 1
-                set_value_in_cell(_work_sheet.Cells(list + 1, i + 1), line(i))
+                set_value_in_cell(_work_sheet.Cells(row + 1, i + 1), line(i))
             Next
         Next
 
@@ -398,14 +398,14 @@ Module ModuleExcel
                 ' Rows with an empty source are skipped. A source without a target aborts the
                 ' whole load, and the result is Nothing.
                 If Not String.IsNullOrWhiteSpace(data(row, 1)) Then
-                    Dim work As New TaiyakuInfo
-                    work.source = data(row, 1)
-                    work.target = data(row, 2)
-                    If String.IsNullOrWhiteSpace(work.target) Then
+                    Dim taiyaku_info As New TaiyakuInfo
+                    taiyaku_info.source = data(row, 1)
+                    taiyaku_info.target = data(row, 2)
+                    If String.IsNullOrWhiteSpace(taiyaku_info.target) Then
                         message_err = My.Resources.mes_1809
                         Exit For
                     End If
-                    list_word.Add(work)
+                    list_word.Add(taiyaku_info)
                 End If
             Next
 
@@ -433,7 +433,7 @@ Module ModuleExcel
     ''' <returns>行数、列数/起点は 1 / listの要素は複数</returns>
     Private Function get_used_range(sht As Microsoft.Office.Interop.Excel.Worksheet) As List(Of Integer())
 
-        Dim widths As New List(Of Integer())
+        Dim cell_positions As New List(Of Integer())
         ' Find("*") returns Nothing on a sheet with no values.
         Dim rng_first As Microsoft.Office.Interop.Excel.Range = sht.Cells.Find("*")
         Dim rng_next As Microsoft.Office.Interop.Excel.Range = Nothing
@@ -442,7 +442,7 @@ Module ModuleExcel
 
         If IsNothing(rng_first) Then
             ' データなし
-            Return widths
+            Return cell_positions
         End If
 
         cel_range = sht.Range(rng_first.Address())
@@ -452,7 +452,7 @@ Module ModuleExcel
             rng_next = sht.Cells.Find("*", cel_range, , , , XlSearchDirection.xlNext)
             Marshal.ReleaseComObject(cel_range)
             cel_range = Nothing
-            widths.Add({rng_next.Row, rng_next.Column})
+            cell_positions.Add({rng_next.Row, rng_next.Column})
             address = rng_next.Address()
             cel_range = sht.Range(address)
             Marshal.ReleaseComObject(rng_next)
@@ -466,9 +466,9 @@ Module ModuleExcel
 
         ' Sorts into reading order by row, then by column. For example, {3,2} comes before {3,5},
         ' which comes before {4,1}.
-        widths.Sort(New AddressComparer)
+        cell_positions.Sort(New AddressComparer)
 
-        Return widths
+        Return cell_positions
 
     End Function
 
