@@ -489,11 +489,10 @@ NEXT_LINE:
     ''' </summary>
     ''' <remarks></remarks>
     Public Overloads Shared Function load_api_setting_from_app_folder() As Boolean
-        Dim path_api_file As String = PATH_API_SETTING_IN_APP_FOLDER
         ' The default file is offered only when no user is stored, the file exists and the user
         ' answers Yes. True means the settings were loaded.
         If Not String.IsNullOrWhiteSpace(My.Settings.API_USER) _
-            OrElse Not System.IO.File.Exists(path_api_file) _
+            OrElse Not System.IO.File.Exists(PATH_API_SETTING_IN_APP_FOLDER) _
             OrElse Not MsgBoxResult.Yes = MsgBox(My.Resources.mes_0316, MsgBoxStyle.Information + MsgBoxStyle.YesNo) _
             Then
             Return False
