@@ -265,7 +265,7 @@ Module ModuleHelp
     ''' <summary>
     ''' html 内に記述されている URL 取得用ハッシュを用意します。
     ''' </summary>
-    ''' <param name="path_dir_help">ヘルプの入ったフォルダ名</param>
+    ''' <param name="path_help_map">キーに対する飛び先が記述されたファイルパス</param>
     Private Sub ready_url_table(path_help_map As String)
         ' url 取得用ハッシュ
         If (Not IsNothing(_table_url) AndAlso _table_url.Count > 0) Then

@@ -389,15 +389,15 @@ Public Class RibbonTexTra
                                       End Sub
 
             AddHandler btnQA.Click, Sub()
-                                             Process.Start(Server_URL & "content/qa/")
-                                         End Sub
+                                        Process.Start(Server_URL & "content/qa/")
+                                    End Sub
 
             AddHandler btnUpdateHistory.Click, Sub()
-                                            ' PATH_EXE must end with a separator, and Server_URL
-                                            ' with a slash, for these concatenated paths to
-                                            ' resolve.
-                                            Process.Start(PATH_EXE & "Update history.txt")
-                                        End Sub
+                                                   ' PATH_EXE must end with a separator, and Server_URL
+                                                   ' with a slash, for these concatenated paths to
+                                                   ' resolve.
+                                                   Process.Start(PATH_EXE & "Update history.txt")
+                                               End Sub
 
             .Show(location_popup)
         End With

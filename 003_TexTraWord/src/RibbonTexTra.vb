@@ -94,12 +94,12 @@ Public Class RibbonTexTra
                                                 If checked Then My.Settings.翻訳_コメントに訳文 = False
                                             End Sub
             Dim set_ruby_position As EventHandler = Sub(sender1 As Object, e1 As EventArgs)
-                                                ' Both ruby items share this handler, and the sender
-                                                ' decides which option is chosen.
-                                                Dim checked As Boolean = sender1 Is itm_ルビ位置指定あり
-                                                My.Settings.翻訳_コメントに訳文 = checked
-                                                If checked Then My.Settings.原文をコメントに出力 = False
-                                            End Sub
+                                                        ' Both ruby items share this handler, and the sender
+                                                        ' decides which option is chosen.
+                                                        Dim checked As Boolean = sender1 Is itm_ルビ位置指定あり
+                                                        My.Settings.翻訳_コメントに訳文 = checked
+                                                        If checked Then My.Settings.原文をコメントに出力 = False
+                                                    End Sub
             AddHandler itm_ルビ位置指定なし.Click, set_ruby_position
             AddHandler itm_ルビ位置指定あり.Click, set_ruby_position
         End With
